@@ -12,11 +12,11 @@ Friend Module CallD365
     Public Property LastResult As Integer = -1
 
     ''' <summary>
-    ''' Seconds since the fixed base date. A time outside the Integer range gives -1.
+    ''' Seconds since 1 January 1970 (epoch seconds). A time outside the Integer range gives -1.
     ''' </summary>
     Private Function ConvertToEpoch(time As DateTime) As Integer
         Try
-            Return CInt(time.Subtract(CDate("728")).TotalSeconds)
+            Return CInt(time.Subtract(New DateTime(1970, 1, 1)).TotalSeconds)
         Catch ex As OverflowException
             Return -1
         End Try
@@ -64,11 +64,11 @@ Friend Module CallD365
 
                 Dim responseString As String = httpResponse.Content.ReadAsStringAsync().Result
                 Dim StartToken As Integer = responseString.IndexOf("""access_token"":")
-                ' 15 is the length of "access_token": with its quotes and colon. The value runs to
-                ' two characters before the end of the response, so access_token must be the last
-                ' field.
-                d365AccessToken = responseString.Substring(StartToken + 15,
-                                                           responseString.Length - StartToken - 17)
+                ' 16 is the length of "access_token":" with its quotes, colon and the value's opening
+                ' quote. The value runs to two characters before the end of the response, so
+                ' access_token must be the last field.
+                d365AccessToken = responseString.Substring(StartToken + 16,
+                                                           responseString.Length - StartToken - 18)
                 StartToken = responseString.IndexOf("""expires_in"":")
                 ' Reads exactly 4 characters after "expires_in":.
                 Dim tokenDuration As String = responseString.Substring(StartToken + 13, 4)

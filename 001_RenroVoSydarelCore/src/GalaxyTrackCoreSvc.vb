@@ -1,9 +1,9 @@
 Imports System.ServiceModel
-Imports NorthernApex
-Imports NorthernApex.Logger
-Imports NorthernApex.GalaxyTrack.Sydarel
-Imports NorthernApex.GalaxyTrack.Sydarel.Core
-Imports NorthernApex.Data
+Imports RenleTro
+Imports RenleTro.Logger
+Imports RenleTro.GalaxyTrack.Sydarel
+Imports RenleTro.GalaxyTrack.Sydarel.Core
+Imports RenleTro.Data
 Imports System.Data.SqlClient
 Imports LogicNP.CryptoLicensing
 Imports System.Net.Http
@@ -250,7 +250,7 @@ Public Class GalaxyTrackCoreSvc
                             RFID_Count = CallD365.LastResult
                             'If RFID_Count = -1 then we keep waiting 
                             If RFID_Count = -1 Then
-                                Threading.Thread.Sleep(250)
+                                Global.System.Threading.Thread.Sleep(250)
                                 loop_count += 1
                             Else
                                 ' ok done, or restarting 
@@ -552,12 +552,15 @@ Public Class GalaxyTrackCoreSvc
                  & " CompanyPrefix, ItemRef, SerNum, OperatorID, AddDateTime) VALUES (@" & _
                   TextResources.CustomerNumFName & ",@" & TextResources.SubSystemFName & ",@" & TextResources.IdddFName & ",@" & TextResources.ItemNumberFName & ",@" & TextResources.EPCDataFName & ",@" & TextResources.TagTIDFName & _
                  ",@" & TextResources.FilterValFName & ",@" & TextResources.PartitionValFName & ",@" & TextResources.CompanyPrefixFName & ",@" & TextResources.ItemRefFName & ",@" & TextResources.SerNumFName & _
-                 ",@" & TextResources.OperatorIDFName & ")"
+                 ",@" & TextResources.OperatorIDFName & ",@" & TextResources.AdddatetimeFName & ")"
 
                 Dim pCustOrderNo As New SqlParameter("@" & TextResources.CustomerNumFName, SqlDbType.Decimal, 20)
                 pCustOrderNo.Value = custordernumber
                 cmd.Parameters.Add(pCustOrderNo)
                 cmd.Parameters.Add(SqlConnectionManager.AsSqlParameter(TextResources.ErrorNumberFName, 0))
+                cmd.Parameters.Add(SqlConnectionManager.AsSqlParameter(TextResources.SubSystemFName, TextResources.GTrackSubsystem, 50, True))
+                cmd.Parameters.Add(SqlConnectionManager.AsSqlParameter(TextResources.IdddFName, Date.Now))
+                cmd.Parameters.Add(SqlConnectionManager.AsSqlParameter(TextResources.AdddatetimeFName, Date.Now))
                 cmd.Parameters.Add(SqlConnectionManager.AsSqlParameter(TextResources.ItemNumberFName, tagobs.ItemNumber, 50))
                 cmd.Parameters.Add(SqlConnectionManager.AsSqlParameter(TextResources.EPCDataFName, tagobs.EPCData, 37))
                 cmd.Parameters.Add(SqlConnectionManager.AsSqlParameter(TextResources.TagTIDFName, tagobs.TagTID, 50))
