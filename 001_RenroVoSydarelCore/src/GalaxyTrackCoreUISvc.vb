@@ -4,22 +4,16 @@ Imports RenleTro.GalaxyTrack.Sydarel.Core
 
 ''' <summary>
 ''' The service CoreUI calls: station administration, database settings and live status. One
-''' instance serves one CoreUI session and passes SystemManager's events back to it as callbacks
-''' until the session ends.
+''' instance serves one CoreUI session. A session that asks for the live status is a connected
+''' CoreUI: SystemManager's events go back to it as callbacks until the session ends. Sessions
+''' opened for one call only get none (under Mono a client that has taken callbacks and then ends
+''' its session leaves its process unable to open the next one).
 ''' </summary>
 <ServiceBehavior(InstanceContextMode:=InstanceContextMode.PerSession, ConcurrencyMode:=ConcurrencyMode.Multiple)>
 Public Class GalaxyTrackCoreUISvc
     Implements ICoreUIService
 
-    Private ReadOnly mCallback As ICoreUICallback
-
-    Public Sub New()
-        mCallback = OperationContext.Current.GetCallbackChannel(Of ICoreUICallback)()
-        AddHandler SystemManager.StationChanged, AddressOf OnStationChanged
-        AddHandler SystemManager.DatabaseConnectionStateChanged, AddressOf OnDatabaseConnectionStateChanged
-        AddHandler OperationContext.Current.Channel.Closed, AddressOf OnSessionEnded
-        AddHandler OperationContext.Current.Channel.Faulted, AddressOf OnSessionEnded
-    End Sub
+    Private mCallback As ICoreUICallback
 
     Public Function GetStationList() As List(Of StationMaster) Implements ICoreUIService.GetStationList
         Dim stations As List(Of StationMaster) = Nothing
@@ -50,12 +44,25 @@ Public Class GalaxyTrackCoreUISvc
     End Sub
 
     Public Function GetAllStations() As List(Of StationInfo) Implements ICoreUIService.GetAllStations
+        Subscribe()
         Return SystemManager.GetAllStations()
     End Function
 
     Public Function GetDatabaseStatus() As List(Of ServiceStatus) Implements ICoreUIService.GetDatabaseStatus
+        Subscribe()
         Return SystemManager.GetDatabaseStatus()
     End Function
+
+    Private Sub Subscribe()
+        SyncLock Me
+            If mCallback IsNot Nothing Then Return
+            mCallback = OperationContext.Current.GetCallbackChannel(Of ICoreUICallback)()
+        End SyncLock
+        AddHandler SystemManager.StationChanged, AddressOf OnStationChanged
+        AddHandler SystemManager.DatabaseConnectionStateChanged, AddressOf OnDatabaseConnectionStateChanged
+        AddHandler OperationContext.Current.Channel.Closed, AddressOf OnSessionEnded
+        AddHandler OperationContext.Current.Channel.Faulted, AddressOf OnSessionEnded
+    End Sub
 
     Private Sub OnStationChanged(EventType As StationEventType, StnInfo As StationInfo)
         Try

@@ -14,6 +14,9 @@ Friend Module GlobalFunctions
             builder.UserID = App.Configuration.SQLGalaxyTrackUser
             builder.Password = App.Configuration.SQLGalaxyTrackPassword
         End If
+        ' Core uses no ambient transactions; under Mono, opening a netTcp channel or host leaves one
+        ' open on the opening thread, which a connection would otherwise join and never end.
+        builder.Enlist = False
         Return builder.ConnectionString
     End Function
 

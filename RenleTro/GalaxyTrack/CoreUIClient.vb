@@ -45,6 +45,17 @@ Namespace RenleTro.GalaxyTrack.Sydarel.Core
             End If
         End Sub
 
+        ''' <summary>
+        ''' On Mono a duplex channel connects as it is made. When that failed there is nothing to
+        ''' abort, but the base Abort makes the channel again and throws the connect error.
+        ''' </summary>
+        Public Shadows Sub Abort()
+            Try
+                MyBase.Abort()
+            Catch ex As Net.Sockets.SocketException
+            End Try
+        End Sub
+
         Public Function GetStationList() As List(Of StationMaster) Implements ICoreUIService.GetStationList
             Return Channel.GetStationList()
         End Function

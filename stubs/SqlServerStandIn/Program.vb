@@ -51,6 +51,8 @@ Module Program
 
         Dim port = CInt(settings("port"))
         Dim listener As New TcpListener(IPAddress.Loopback, port)
+        ' A restart must not wait for the last run's connections to leave TIME_WAIT.
+        listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
         Try
             listener.Start()
         Catch ex As SocketException

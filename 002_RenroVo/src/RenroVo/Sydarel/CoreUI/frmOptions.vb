@@ -44,10 +44,10 @@ Public Class frmOptions
             CoreUI = New CoreUIClientControl(App.Configuration.CoreEndpointName)
 
 
-            ' The checkbox state is sent as the string "True" or "False"; user and password are
-            ' sent whatever its state.
+            ' Core's last argument is Integrated Security, the opposite of "Use SQL Login", sent as
+            ' the string "True" or "False"; user and password are sent whatever its state.
             CoreUI.UpdateDBConfig(txtGalaxyTrackSQLDataSource.Text, txtGalaxyTrackInitialCatalog.Text, txtGalaxyTrackSqlUser.Text _
-                            , txtGalaxyTrackSQLPassword.Text, CStr(chkGalaxyTrackUseSqlLogin.Checked))
+                            , txtGalaxyTrackSQLPassword.Text, CStr(Not chkGalaxyTrackUseSqlLogin.Checked))
 
             AppLogger.LogMsgUncond(LogLevel.Warning, "CoreUIApplicatioFrom - LogOptionfrmOptionsn - finished calling connections- Calling configuration write", params:={})
             ' The service update runs first; if it throws, the local configuration is not written
@@ -101,6 +101,30 @@ Public Class frmOptions
 
 
     Private Sub btnGalaxyTrackTestSqlConnectionString_Click(sender As Object, e As EventArgs) Handles btnGalaxyTrackTestSqlConnectionString.Click
+
+        ' The entered settings are tried as they stand; any failure, a missing data source
+        ' included, is reported rather than thrown.
+        Dim builder As New System.Data.SqlClient.SqlConnectionStringBuilder()
+        builder.DataSource = txtGalaxyTrackSQLDataSource.Text
+        builder.InitialCatalog = txtGalaxyTrackInitialCatalog.Text
+        builder.IntegratedSecurity = Not chkGalaxyTrackUseSqlLogin.Checked
+        If chkGalaxyTrackUseSqlLogin.Checked Then
+            builder.UserID = txtGalaxyTrackSqlUser.Text
+            builder.Password = txtGalaxyTrackSQLPassword.Text
+        End If
+        builder.ConnectTimeout = 5
+        ' Under Mono the open Core session leaves an ambient transaction on this thread; joining it
+        ' would hold a transaction open on the database.
+        builder.Enlist = False
+
+        Try
+            Using conn As New System.Data.SqlClient.SqlConnection(builder.ConnectionString)
+                conn.Open()
+            End Using
+            MessageBox.Show(Me, "The database connection succeeded.", "Test Database Connection", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Catch ex As Exception
+            MessageBox.Show(Me, "The database connection failed: " & ex.Message, "Test Database Connection", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        End Try
 
     End Sub
 
