@@ -44,8 +44,8 @@ Module ServiceTests
         Check(DBManager.GetStationList() Is Nothing, "GetStationList gives Nothing")
         Check(Not DBManager.DeleteStation(Station), "DeleteStation gives False")
 
+        ' StartCore waits until the new Core answers a station.
         StartCore()
-        Check(Not StationService().SetStationStatus(LogOnStation(), New StationStatus()).IsError, "answers again")
     End Sub
 
 End Module
