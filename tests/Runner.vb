@@ -155,8 +155,14 @@ Module Runner
         Return Monitor.GetAllStations().Select(Function(s) s.StnMaster.Name).ToList()
     End Function
 
+    ''' <summary>
+    ''' A station's client: basicHttp's SOAP 1.1 over HTTP, without keep-alive, as under Mono a kept
+    ''' connection to a Core that has since restarted waits out the whole timeout.
+    ''' </summary>
     Friend Function StationService() As ICoreService
-        Return New ChannelFactory(Of ICoreService)(New BasicHttpBinding(), StationUrl).CreateChannel()
+        Dim binding As New Channels.CustomBinding(New Channels.TextMessageEncodingBindingElement(Channels.MessageVersion.Soap11, Text.Encoding.UTF8),
+                                                  New Channels.HttpTransportBindingElement() With {.KeepAliveEnabled = False})
+        Return New ChannelFactory(Of ICoreService)(binding, StationUrl).CreateChannel()
     End Function
 
     ''' <summary>Runs a statement on the stand-in; values follow their names: "@a", 1, "@b", 2.</summary>
