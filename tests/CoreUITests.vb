@@ -105,10 +105,33 @@ Module CoreUITests
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Runs last here: under Mono, once its session has taken callbacks and closed, this process
-    ''' opens no new one.
-    ''' </summary>
+    ''' <summary>Answers each modal dialog the action opens, from a timer on this (the UI) thread.</summary>
+    Friend Sub Answering(answer As Action(Of Form), action As Action)
+        Using timer As New Timer With {.Interval = 200}
+            AddHandler timer.Tick, Sub()
+                                       For Each dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+                                           answer(dialog)
+                                       Next
+                                   End Sub
+            timer.Start()
+            action()
+        End Using
+    End Sub
+
+    ''' <summary>The text of one of Mono's message boxes.</summary>
+    Friend Function MessageText(box As Form) As String
+        Return CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
+    End Function
+
+End Module
+
+''' <summary>
+''' The main window, run last against a Core started afresh: under Mono, once a session that has
+''' taken callbacks ends, Core's listener may take a later connection from the same process for
+''' that session's and never answer it.
+''' </summary>
+Module MainWindowTests
+
     Public Sub TheMainWindowShowsStationsLiveChangesThemAndKeepsItsPlace()
         App.Configuration.Bounds = New Rectangle(40, 30, 900, 500)
         App.Configuration.KeepWindowOnTop = True
@@ -148,23 +171,5 @@ Module CoreUITests
         AreEqual(New Rectangle(60, 50, 800, 450), App.Configuration.Bounds, "bounds saved")
         Check(File.ReadAllText(Path.Combine(AppData.AppDataPaths.GetAppDataPath(), "RenroVo.Sydarel.CoreUI.config.xml")).Contains("60, 50, 800, 450"), "bounds written")
     End Sub
-
-    ''' <summary>Answers each modal dialog the action opens, from a timer on this (the UI) thread.</summary>
-    Private Sub Answering(answer As Action(Of Form), action As Action)
-        Using timer As New Timer With {.Interval = 200}
-            AddHandler timer.Tick, Sub()
-                                       For Each dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
-                                           answer(dialog)
-                                       Next
-                                   End Sub
-            timer.Start()
-            action()
-        End Using
-    End Sub
-
-    ''' <summary>The text of one of Mono's message boxes.</summary>
-    Private Function MessageText(box As Form) As String
-        Return CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box))
-    End Function
 
 End Module

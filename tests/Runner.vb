@@ -42,7 +42,7 @@ Module Runner
             mOrderServices = StartStandIn("OrderServicesStandIn", "")
             StartCore()
             OpenMonitor()
-            For Each testModule As Type In {GetType(StationTests), GetType(StationManagerTests), GetType(CoreUITests), GetType(ServiceTests)}
+            For Each testModule As Type In {GetType(StationTests), GetType(StationManagerTests), GetType(CoreUITests), GetType(ServiceTests), GetType(MainWindowTests)}
                 For Each test As MethodInfo In testModule.GetMethods(BindingFlags.Public Or BindingFlags.Static).OrderBy(Function(m) m.MetadataToken)
                     Try
                         test.Invoke(Nothing, Nothing)
@@ -102,8 +102,11 @@ Module Runner
                         Return StationService().GetVersion() <> ""
                     Catch ex As CommunicationException
                         Return False
+                    Catch ex As TimeoutException
+                        ' Under Mono a request that meets the host while it opens may go unanswered.
+                        Return False
                     End Try
-                End Function, 60, "Core answers")
+                End Function, 90, "Core answers")
     End Sub
 
     ''' <summary>Sends SIGTERM, as the README's stop command does, and waits for the process to end.</summary>
@@ -124,8 +127,8 @@ Module Runner
 
 #Region "Helpers"
     ''' <summary>
-    ''' One CoreUI session for the whole run, as frmMain keeps one: it takes Core's callbacks. Under
-    ''' Mono a process that ends a session which has taken callbacks can't open the next one.
+    ''' One CoreUI session for the whole run, as frmMain keeps one: it takes Core's callbacks (see
+    ''' GalaxyTrackCoreUISvc on why such a session is not ended while Core runs).
     ''' </summary>
     Friend Monitor As CoreUIClient
     Private ReadOnly mHeard As New List(Of String)
@@ -162,6 +165,7 @@ Module Runner
     Friend Function StationService() As ICoreService
         Dim binding As New Channels.CustomBinding(New Channels.TextMessageEncodingBindingElement(Channels.MessageVersion.Soap11, Text.Encoding.UTF8),
                                                   New Channels.HttpTransportBindingElement() With {.KeepAliveEnabled = False})
+        binding.SendTimeout = TimeSpan.FromSeconds(30)
         Return New ChannelFactory(Of ICoreService)(binding, StationUrl).CreateChannel()
     End Function
 

@@ -3,7 +3,7 @@ Imports RenroVo.Sydarel.CoreUI
 
 ''' <summary>
 ''' Core as a service: its event log, the database going down and coming back, stop and restart.
-''' These run last, as they take Core's database and Core itself away.
+''' These run near the end, as they take Core's database and Core itself away.
 ''' </summary>
 Module ServiceTests
 

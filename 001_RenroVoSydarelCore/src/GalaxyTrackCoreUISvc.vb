@@ -6,8 +6,9 @@ Imports RenleTro.GalaxyTrack.Sydarel.Core
 ''' The service CoreUI calls: station administration, database settings and live status. One
 ''' instance serves one CoreUI session. A session that asks for the live status is a connected
 ''' CoreUI: SystemManager's events go back to it as callbacks until the session ends. Sessions
-''' opened for one call only get none (under Mono a client that has taken callbacks and then ends
-''' its session leaves its process unable to open the next one).
+''' opened for one call only get none: under Mono, once a session that has taken callbacks ends,
+''' the listener may take a later connection from the same process for that session's and never
+''' answer it, and CoreUI opens one such session for every station call.
 ''' </summary>
 <ServiceBehavior(InstanceContextMode:=InstanceContextMode.PerSession, ConcurrencyMode:=ConcurrencyMode.Multiple)>
 Public Class GalaxyTrackCoreUISvc
