@@ -21,7 +21,7 @@ Module CoreUITests
             "<AppConfig><add key=""WindowState"" value=""Sideways"" /></AppConfig></configuration>")
 
         AreEqual("netPipe_CoreUI", App.Configuration.CoreEndpointName, "default endpoint")
-        Check(Directory.GetFiles(folder, "RenroVo.Sydarel.CoreUI.config.xml_*").Length = 1, "the corrupt file is backed up")
+        Check(Directory.GetFiles(folder, "RenroVo.Sydarel.CoreUI.config.xml_" & Now.ToString("yyyyMMdd") & "_*").Length = 1, "the corrupt file is backed up under today's date")
         Check(File.ReadAllText(configFile).Contains("netPipe_CoreUI"), "a fresh file with defaults")
     End Sub
 
@@ -30,19 +30,19 @@ Module CoreUITests
         Dim watch As Stopwatch = Stopwatch.StartNew()
         Check(DBManager.AddStation(stn, 0), "added")
         Check(watch.ElapsedMilliseconds < 5000, "AddStation returns at once")
-        AreEqual("from CoreUI", Sql("SELECT Description FROM StationMaster WHERE Name = 'STN-UI'"), "row written")
+        AreEqual("from CoreUI", Sql("SELECT Description FROM StationMaster WHERE Name = @n", "@n", "STN-UI"), "row written")
         Check(DBManager.GetStationList().Exists(Function(s) s.Name = "STN-UI" AndAlso s.ActivationKey = "ACT-UI"), "listed")
         WaitFor(Function() CoreStations().Contains("STN-UI"), 10, "Core's list has it")
 
         stn.Description = "edited"
         Check(DBManager.UpdateStation(stn), "updated")
-        AreEqual("edited", Sql("SELECT Description FROM StationMaster WHERE Name = 'STN-UI'"), "row changed")
+        AreEqual("edited", Sql("SELECT Description FROM StationMaster WHERE Name = @n", "@n", "STN-UI"), "row changed")
         Check(Not DBManager.UpdateStation(New StationMaster With {.Name = "NO-SUCH"}), "an unknown name is not updated")
 
         watch.Restart()
         Check(DBManager.DeleteStation("STN-UI"), "deleted")
         Check(watch.ElapsedMilliseconds < 5000, "DeleteStation returns at once")
-        AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM StationMaster WHERE Name = 'STN-UI'")), "row gone")
+        AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM StationMaster WHERE Name = @n", "@n", "STN-UI")), "row gone")
         WaitFor(Function() Not CoreStations().Contains("STN-UI"), 10, "Core's list drops it")
         Check(Not DBManager.DeleteStation("STN-UI"), "deleting again fails")
     End Sub
@@ -72,6 +72,10 @@ Module CoreUITests
             Check(said(2).Contains("failed"), "no data source: " & said(2))
             frm.chkGalaxyTrackUseSqlLogin.Checked = False
             Check(Not frm.pnlSnapshotSQLLogin.Enabled, "the panel follows the box")
+            ' Integrated security fails inside Mono's client with a long message: only its first line is shown.
+            frm.txtGalaxyTrackSQLDataSource.Text = "127.0.0.1"
+            test()
+            Check(said(3).Contains("failed") AndAlso Not said(3).Contains(vbLf), "integrated security, one line: " & said(3))
         End Using
     End Sub
 
@@ -157,13 +161,13 @@ Module MainWindowTests
                                            stationDialog.btnOK.PerformClick()
                                        End Sub
         Answering(entry, AddressOf frm.btnAdd.PerformClick)
-        AreEqual("added in the window", Sql("SELECT Description FROM StationMaster WHERE Name = 'STN-MAIN'"), "added")
+        AreEqual("added in the window", Sql("SELECT Description FROM StationMaster WHERE Name = @n", "@n", "STN-MAIN"), "added")
         frm.lvwStations.Items("STN-MAIN").Selected = True
         Answering(entry, AddressOf frm.btnEdit.PerformClick)
-        AreEqual("edited in the window", Sql("SELECT Description FROM StationMaster WHERE Name = 'STN-MAIN'"), "edited")
+        AreEqual("edited in the window", Sql("SELECT Description FROM StationMaster WHERE Name = @n", "@n", "STN-MAIN"), "edited")
         frm.lvwStations.Items("STN-MAIN").Selected = True
         Answering(Sub(confirm) confirm.DialogResult = DialogResult.Yes, AddressOf frm.btnDelete.PerformClick)
-        AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM StationMaster WHERE Name = 'STN-MAIN'")), "deleted")
+        AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM StationMaster WHERE Name = @n", "@n", "STN-MAIN")), "deleted")
         Check(Not frm.lvwStations.Items.ContainsKey("STN-MAIN"), "gone from the list")
 
         frm.Bounds = New Rectangle(60, 50, 800, 450)

@@ -38,7 +38,7 @@ Module Runner
         Dim passed, failed As Integer
         Try
             StartSqlServer()
-            Sql("INSERT INTO StationMaster (Name, Description, ActivationKey, LicenseKey) VALUES (@n, 'Packing line 1', 'ACT-01', 'LIC-01')", "@n", Station)
+            Sql("INSERT INTO StationMaster (Name, Description, ActivationKey, LicenseKey) VALUES (@n, @d, @a, @l)", "@n", Station, "@d", "Packing line 1", "@a", "ACT-01", "@l", "LIC-01")
             mOrderServices = StartStandIn("OrderServicesStandIn", "")
             StartCore()
             OpenMonitor()

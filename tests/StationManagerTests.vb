@@ -51,11 +51,11 @@ Module StationManagerTests
     End Sub
 
     Public Sub AReloadAddsNewStationsAndRemovesDeletedOnes()
-        Sql("INSERT INTO StationMaster (Name, Description) VALUES ('STN-TEMP', 'temporary')")
+        Sql("INSERT INTO StationMaster (Name, Description) VALUES (@n, @d)", "@n", "STN-TEMP", "@d", "temporary")
         Dim manager As New OpenStationManager()
         Check(manager.Load(), "stations loaded")
-        Sql("DELETE FROM StationMaster WHERE Name = 'STN-TEMP'")
-        Sql("INSERT INTO StationMaster (Name, Description) VALUES ('STN-NEW', 'new')")
+        Sql("DELETE FROM StationMaster WHERE Name = @n", "@n", "STN-TEMP")
+        Sql("INSERT INTO StationMaster (Name, Description) VALUES (@n, @d)", "@n", "STN-NEW", "@d", "new")
         manager.Events.Clear()
 
         manager.Reload()
@@ -64,17 +64,17 @@ Module StationManagerTests
         Check(manager.Events.Contains("Changed " & Station), "Changed raised")
         Dim names As List(Of String) = manager.GetStationList().Select(Function(s) s.StnMaster.Name).ToList()
         Check(names.Contains("STN-NEW") AndAlso Not names.Contains("STN-TEMP"), "list follows the database")
-        Sql("DELETE FROM StationMaster WHERE Name = 'STN-NEW'")
+        Sql("DELETE FROM StationMaster WHERE Name = @n", "@n", "STN-NEW")
     End Sub
 
     Public Sub ACallFromAnUnknownStationReloadsCoresList()
-        Sql("INSERT INTO StationMaster (Name, Description, AuthToken) VALUES ('STN-LATE', 'added behind Core', 'late-token')")
+        Sql("INSERT INTO StationMaster (Name, Description, AuthToken) VALUES (@n, @d, @t)", "@n", "STN-LATE", "@d", "added behind Core", "@t", "late-token")
         Try
             Check(Not CoreStations().Contains("STN-LATE"), "not yet known")
             Check(Not StationService().SetStationStatus("late-token", New StationStatus With {.IsEnabled = True}).IsError, "call accepted")
             WaitFor(Function() CoreStations().Contains("STN-LATE"), 10, "Core reloads its list")
         Finally
-            Sql("DELETE FROM StationMaster WHERE Name = 'STN-LATE'")
+            Sql("DELETE FROM StationMaster WHERE Name = @n", "@n", "STN-LATE")
         End Try
     End Sub
 

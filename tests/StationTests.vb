@@ -9,11 +9,11 @@ Module StationTests
         AreEqual(GetType(RenroVo.Sydarel.Core.SvcMain).Assembly.GetName().Version.ToString(), StationService().GetVersion(), "version")
     End Sub
 
-    Public Sub AuthenticateStationRefusesUnknownKeyAndEveryLicence()
+    Public Sub AuthenticateStationRefusesUnknownKeyAndEveryLicense()
         Dim unknown As CoreAuthResponse = StationService().AuthenticateStation(New ActivationToken With {.Key = "NO-SUCH-KEY", .SoftwareVersion = "1.0"})
         AreEqual(ErrorCode.StationInfoNotFound, unknown.ErrCode, "unknown key")
 
-        ' STN-01 holds a licence key: the licensing stand-in refuses every licence.
+        ' STN-01 holds a license key: the licensing stand-in refuses every license.
         Dim licensed As CoreAuthResponse = StationService().AuthenticateStation(New ActivationToken With {.Key = "ACT-01", .SoftwareVersion = "1.0"})
         Check(licensed.IsError AndAlso String.IsNullOrEmpty(licensed.AuthToken), "a licensed station is refused")
         Check(Sql("SELECT AuthTimestamp FROM StationMaster WHERE Name = @n", "@n", Station) Is DBNull.Value, "no authorization saved")
@@ -41,14 +41,15 @@ Module StationTests
 
         Dim deleted As OrderDeletedResponse = StationService().OrderDeleted(token, 4711D)
         Check(Not deleted.IsError AndAlso deleted.OrderDeleted, "order 4711 deleted")
-        AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM GetTwoOrderHead WHERE CustOrderNumber = 4711")), "rows left")
+        AreEqual(0, CInt(Sql("SELECT COUNT(*) FROM GetTwoOrderHead WHERE CustOrderNumber = @o", "@o", 4711D)), "rows left")
         ' A second delete finds no row and reports the database error.
         AreEqual(ErrorCode.DBUpdateFail, StationService().OrderDeleted(token, 4711D).ErrCode, "deleting again")
     End Sub
 
     Public Sub GetTagInfoFindsTagsAndReportsUnknownOnes()
         Dim token As String = LogOnStation()
-        Sql("INSERT INTO GetTwoRFIDList (CustOrderNumber, PickListNumber, ItemNumber, EPCData, TagTID, OperatorID) VALUES (880001, 12, 'ITEM-7', '3034257BF400B7800004CB2F', 'E2003412B802011234567890', 'STN-01')")
+        Sql("INSERT INTO GetTwoRFIDList (CustOrderNumber, PickListNumber, ItemNumber, EPCData, TagTID, OperatorID) VALUES (@o, @p, @i, @e, @t, @s)",
+            "@o", 880001D, "@p", 12L, "@i", "ITEM-7", "@e", "3034257BF400B7800004CB2F", "@t", "E2003412B802011234567890", "@s", "STN-01")
         Dim found As TagInfoResponse = StationService().GetTagInfo(token, "E2003412B802011234567890")
         Check(Not found.IsError, "tag found: " & found.ToString())
         AreEqual(1, found.TagList.Count, "tags")
@@ -61,18 +62,18 @@ Module StationTests
     Public Sub LogOrderFulfillmentReplacesTheOrdersRowsWithItsTags()
         Dim token As String = LogOnStation()
         ' DeleteOrderInfo succeeds only when it deletes exactly one earlier row of the order.
-        Sql("INSERT INTO GetOneBox (CustNumC, ItemNumber) VALUES (990001, 'EARLIER')")
+        Sql("INSERT INTO GetOneBox (CustNumC, ItemNumber) VALUES (@o, @i)", "@o", 990001D, "@i", "EARLIER")
         Dim order As New GalaxyOrder With {.CustOrderNumber = 990001D}
         order.ItemList.Add(New TagObservation With {.ItemNumber = "ITEM-1", .EPCData = "3034257BF400B7800004CB2F", .TagTID = "TID-1", .StationName = Station,
                            .SGTIN96Tag = New SGTIN96 With {.FilterValue = 1, .PartitionValue = 5, .CompanyPrefix = 614141, .ItemReference = 812345, .SerialNumber = 6789}})
         order.ItemList.Add(New TagObservation With {.ItemNumber = "ITEM-2", .EPCData = "E2801160", .TagTID = "TID-2", .StationName = Station})
         Dim resp As CoreResponse = StationService().LogOrderFulfillment(token, order)
         Check(Not resp.IsError, "fulfilment logged: " & resp.ToString())
-        AreEqual(2, CInt(Sql("SELECT COUNT(*) FROM GetOneBox WHERE CustNumC = 990001")), "rows of the order")
-        AreEqual(6789L, Sql("SELECT SerNum FROM GetOneBox WHERE TagTID = 'TID-1'"), "serial number")
-        AreEqual("GTrack", Sql("SELECT SubSystem FROM GetOneBox WHERE TagTID = 'TID-2'"), "subsystem")
-        Check(Sql("SELECT AddDateTime FROM GetOneBox WHERE TagTID = 'TID-2'") IsNot DBNull.Value, "add time")
-        Check(Sql("SELECT SerNum FROM GetOneBox WHERE TagTID = 'TID-2'") Is DBNull.Value, "no SGTIN values")
+        AreEqual(2, CInt(Sql("SELECT COUNT(*) FROM GetOneBox WHERE CustNumC = @o", "@o", 990001D)), "rows of the order")
+        AreEqual(6789L, Sql("SELECT SerNum FROM GetOneBox WHERE TagTID = @t", "@t", "TID-1"), "serial number")
+        AreEqual("GTrack", Sql("SELECT SubSystem FROM GetOneBox WHERE TagTID = @t", "@t", "TID-2"), "subsystem")
+        Check(Sql("SELECT AddDateTime FROM GetOneBox WHERE TagTID = @t", "@t", "TID-2") IsNot DBNull.Value, "add time")
+        Check(Sql("SELECT SerNum FROM GetOneBox WHERE TagTID = @t", "@t", "TID-2") Is DBNull.Value, "no SGTIN values")
 
         ' Now two rows stand, so the delete is not "exactly one" and nothing is written.
         AreEqual(ErrorCode.DBUpdateFail, StationService().LogOrderFulfillment(token, order).ErrCode, "second fulfilment")

@@ -1,5 +1,4 @@
 Imports System.ServiceModel
-Imports RenleTro
 Imports RenleTro.Logger
 Imports RenleTro.GalaxyTrack.Sydarel
 Imports RenleTro.GalaxyTrack.Sydarel.Core
@@ -250,7 +249,7 @@ Public Class GalaxyTrackCoreSvc
                             RFID_Count = CallD365.LastResult
                             'If RFID_Count = -1 then we keep waiting 
                             If RFID_Count = -1 Then
-                                Global.System.Threading.Thread.Sleep(250)
+                                Threading.Thread.Sleep(250)
                                 loop_count += 1
                             Else
                                 ' ok done, or restarting 

@@ -49,7 +49,7 @@ Friend Module TextResources
     Friend Const DBSProv As String = "GalaxyTrackDatabase"
     Friend Const LikeINeedTheFName As String = "Sydarel.Core.ConfigKey"
     Friend Const GTrackSubsystem As String = "GTrack"
-    ''' <summary>No development licence key is shipped.</summary>
+    ''' <summary>No development license key is shipped.</summary>
     Friend Const DevLicenseKey As String = ""
     ''' <summary>Run at every start: no station session survives a restart.</summary>
     Friend Const DBInitCommand As String = "UPDATE StationMaster SET SessionStartCLRDT = NULL, SessionStartDBDT = NULL"
@@ -68,10 +68,10 @@ Friend Module TextResources
     Friend Const NoStationRecord As String = "No station record."
     Friend Const NoStationFound As String = "No station is registered with this activation key."
     Friend Const StnNotRegistered As String = "The station is not logged on: unknown authorization token."
-    Friend Const NonMatchingLicense As String = "The station's licence does not match its activation key."
+    Friend Const NonMatchingLicense As String = "The station's license does not match its activation key."
     Friend Const StationAuthFail As String = "The station's authorization could not be saved."
-    Friend Const StnAuthorized As String = "Station at {0} authorized, activation key {1}, licence {2}"
-    Friend Const UnAuthStn As String = "Unauthorized station at {0}: activation key {1} does not match licence {2}"
+    Friend Const StnAuthorized As String = "Station at {0} authorized, activation key {1}, license {2}"
+    Friend Const UnAuthStn As String = "Unauthorized station at {0}: activation key {1} does not match license {2}"
     Friend Const UnAuthStn2 As String = "Unauthorized station at {0}: no station has activation key {1}"
     Friend Const SoftwareUpgradeFail As String = "Could not clear the authorization of station {0}"
     Friend Const AuthOperationTiming As String = "AuthenticateStation from {0}, key {1}: {2} ms"

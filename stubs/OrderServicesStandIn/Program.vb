@@ -4,18 +4,13 @@ Module Program
     Public Settings As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
     Public Counts As New Dictionary(Of String, Integer)
 
-    Sub Main(args As String())
+    Sub Main()
         For Each line In File.ReadAllLines(Path.Combine(AppContext.BaseDirectory, "settings.txt"))
             Dim eq = line.IndexOf("="c)
             If line.TrimStart().StartsWith("#") OrElse eq < 1 Then Continue For
             Settings(line.Substring(0, eq).Trim()) = line.Substring(eq + 1).Trim()
         Next
-        Dim dataFile = Path.Combine(AppContext.BaseDirectory, "containers.csv")
-        For i = 0 To args.Length - 2
-            If args(i) = "--port" Then Settings("Port") = args(i + 1)
-            If args(i) = "--data" Then dataFile = args(i + 1)
-        Next
-        For Each line In File.ReadAllLines(dataFile).Skip(1)   ' first line is the header
+        For Each line In File.ReadAllLines(Path.Combine(AppContext.BaseDirectory, "containers.csv")).Skip(1)   ' first line is the header
             If line.Trim() = "" Then Continue For
             Dim parts = line.Split(","c)
             Counts(parts(0).Trim()) = Integer.Parse(parts(1).Trim())

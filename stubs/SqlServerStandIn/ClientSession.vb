@@ -1,6 +1,6 @@
 ' SqlServerStandIn: a stand-in for Microsoft SQL Server that speaks just the TDS that Mono's
 ' SqlClient uses and runs each statement on SQLite. This file: one client connection
-' (pre-login, login, SQL batches, sp_executesql RPCs and transaction requests).
+' (pre-login, login, SQL batches and sp_executesql RPCs).
 
 ''' <summary>A statement failure sent back as a SQL Server error with this number and class 16.</summary>
 Public Class StandInError
@@ -20,12 +20,10 @@ Public Class ClientSession
     Private Shared ReadOnly PreLoginAnswer As Byte() = {
         0, 0, 26, 0, 6, 1, 0, 32, 0, 1, 2, 0, 33, 0, 1, 3, 0, 34, 0, 0, 4, 0, 34, 0, 1, &HFF,
         15, 0, 7, &HD0, 0, 0, 2, 0, 0}
-    Private Shared ReadOnly TransactionId As Byte() = BitConverter.GetBytes(1L)
 
     Private ReadOnly client As TcpClient
     Private ReadOnly user As String, password As String
     Private ReadOnly database As SqliteBackend
-    Private inTransaction As Boolean
 
     Sub New(client As TcpClient, user As String, password As String, database As SqliteBackend)
         Me.client = client
@@ -41,8 +39,6 @@ Public Class ClientSession
             Do
                 Dim request = ReadMessage(stream)
                 If request Is Nothing Then Exit Do
-                ' Reset flag: a pooled connection is reused, so an open transaction ends.
-                If (request.Status And 8) <> 0 AndAlso inTransaction Then EndTransaction(False)
                 Dim reply As New TokenWriter
                 Dim loggedIn = True
                 Try
@@ -51,7 +47,6 @@ Public Class ClientSession
                         Case &H10 : loggedIn = Login(request.Payload, reply)
                         Case &H1 : SqlBatch(request.Payload, reply)
                         Case &H3 : RemoteCall(request.Payload, reply)
-                        Case &HE : TransactionRequest(request.Payload, reply)
                         Case Else : Throw New StandInError(50000, "Unsupported TDS packet type " & request.Type)
                     End Select
                 Catch ex As Exception
@@ -69,11 +64,6 @@ Public Class ClientSession
         Catch ex As Exception
             Console.Error.WriteLine("connection failed: " & ex.ToString())
         Finally
-            Try
-                If inTransaction Then EndTransaction(False)
-            Catch ex As Exception
-                Console.Error.WriteLine("rollback on disconnect failed: " & ex.Message)
-            End Try
             client.Close()
         End Try
     End Sub
@@ -138,26 +128,12 @@ Public Class ClientSession
     Private Shared Function ReadValue(r As BinaryReader) As Object
         Dim type = r.ReadByte()
         Select Case type
-            Case &HE7 ' NVARCHAR; max length 0xFFFF means PLP chunks
-                Dim maxLength = r.ReadUInt16()
+            Case &HE7 ' NVARCHAR
+                r.ReadUInt16() ' max length
                 r.ReadBytes(5) ' collation
-                If maxLength <> &HFFFF Then
-                    Dim length = r.ReadUInt16()
-                    Return If(length = &HFFFF, Nothing, ReadText(r, length \ 2))
-                End If
-                If r.ReadUInt64() = ULong.MaxValue Then Return Nothing
-                Dim text As New StringBuilder
-                Do
-                    Dim chunk = r.ReadInt32()
-                    If chunk = 0 Then Exit Do
-                    text.Append(ReadText(r, chunk \ 2))
-                Loop
-                Return text.ToString()
-            Case &H63 ' NTEXT: statements above 4000 characters
-                r.ReadInt32() : r.ReadBytes(5)
-                Dim length = r.ReadInt32()
-                Return If(length = -1, Nothing, ReadText(r, length \ 2))
-            Case &H26, &H68, &H6D, &H6F, &H6A, &H6C ' INTN, BITN, FLTN, DATETIMEN, DECIMALN, NUMERICN
+                Dim length = r.ReadUInt16()
+                Return If(length = &HFFFF, Nothing, ReadText(r, length \ 2))
+            Case &H26, &H68, &H6F, &H6A, &H6C ' INTN, BITN, DATETIMEN, DECIMALN, NUMERICN
                 r.ReadByte() ' max length
                 Dim scale = 0
                 If type = &H6A OrElse type = &H6C Then
@@ -174,7 +150,6 @@ Public Class ClientSession
                         Dim value = BitConverter.ToInt64(wide, 0)
                         Return If(length = 1, value, value << (64 - length * 8) >> (64 - length * 8))
                     Case &H68 : Return b(0) <> 0
-                    Case &H6D : Return If(length = 4, CDbl(BitConverter.ToSingle(b, 0)), BitConverter.ToDouble(b, 0))
                     Case &H6F
                         Dim ms = Math.Round(BitConverter.ToUInt32(b, 4) * 10.0 / 3.0)
                         Return New Date(1900, 1, 1).AddDays(BitConverter.ToInt32(b, 0)).AddMilliseconds(ms)
@@ -187,31 +162,4 @@ Public Class ClientSession
         End Select
         Throw New StandInError(50000, "Unsupported parameter type 0x" & type.ToString("X2"))
     End Function
-
-    ' Transaction manager request: 5 begin, 7 commit, 8 rollback.
-    Private Sub TransactionRequest(p As Byte(), reply As TokenWriter)
-        Dim r = RequestReader(p)
-        Dim request = r.ReadUInt16()
-        If request = 5 Then
-            If inTransaction Then Throw New StandInError(50000, "A transaction is already open on this connection.")
-            database.BeginTransaction()
-            inTransaction = True
-            reply.EnvChange(8, TransactionId, {})
-        ElseIf request = 7 OrElse request = 8 Then
-            If Not inTransaction Then
-                Throw New StandInError(If(request = 7, 3902, 3903), "The " & If(request = 7, "COMMIT", "ROLLBACK") &
-                                       " TRANSACTION request has no corresponding BEGIN TRANSACTION.")
-            End If
-            EndTransaction(request = 7)
-            reply.EnvChange(If(request = 7, 9, 10), {}, TransactionId)
-        Else
-            Throw New StandInError(50000, "Unsupported transaction request " & request)
-        End If
-        reply.Done(&HFD, 0, 0, 0)
-    End Sub
-
-    Private Sub EndTransaction(commit As Boolean)
-        inTransaction = False
-        database.EndTransaction(commit)
-    End Sub
 End Class

@@ -1,12 +1,10 @@
 ' SqlServerStandIn: a stand-in for Microsoft SQL Server that speaks just the TDS that Mono's
 ' SqlClient uses and runs each statement on SQLite. This file: how a result column goes out,
-' always as a nullable TDS type (INTN, BITN, FLTN, DECIMALN, DATETIMEN or NVARCHAR).
+' always as a nullable TDS type (INTN, DECIMALN, DATETIMEN or NVARCHAR).
 
 Public Class ColumnType
     Private Shared ReadOnly Invariant As CultureInfo = CultureInfo.InvariantCulture
-    Private Const IntN As Byte = &H26, BitN As Byte = &H68, FltN As Byte = &H6D
-    Private Const DecimalN As Byte = &H6A, DateTimeN As Byte = &H6F, NVarChar As Byte = &HE7
-    Private Const Plp As Integer = &HFFFF ' NVARCHAR length of nvarchar(max): values in chunks
+    Private Const IntN As Byte = &H26, DecimalN As Byte = &H6A, DateTimeN As Byte = &H6F, NVarChar As Byte = &HE7
 
     Public Token As Byte
     Public Length As Integer ' bytes; for NVARCHAR the maximum
@@ -22,44 +20,36 @@ Public Class ColumnType
         Dim m = Regex.Match(declared.ToUpperInvariant(), "^\s*(\w+)\s*(?:\(\s*(\w+)\s*(?:,\s*(\d+))?)?")
         Dim size As Integer, hasSize = Integer.TryParse(m.Groups(2).Value, size)
         Select Case m.Groups(1).Value
-            Case "TINYINT" : Return New ColumnType(IntN, 1)
-            Case "SMALLINT" : Return New ColumnType(IntN, 2)
-            Case "INT", "INTEGER" : Return New ColumnType(IntN, 4)
+            Case "INT" : Return New ColumnType(IntN, 4)
             Case "BIGINT" : Return New ColumnType(IntN, 8)
-            Case "BIT" : Return New ColumnType(BitN, 1)
-            Case "FLOAT", "REAL", "DOUBLE" : Return New ColumnType(FltN, 8)
-            Case "DATETIME", "DATETIME2", "SMALLDATETIME", "DATE" : Return New ColumnType(DateTimeN, 8)
-            Case "DECIMAL", "NUMERIC"
+            Case "DATETIME" : Return New ColumnType(DateTimeN, 8)
+            Case "DECIMAL"
                 Dim precision = If(hasSize, size, 18)
                 Dim length = If(precision <= 9, 5, If(precision <= 19, 9, If(precision <= 28, 13, 17)))
                 Dim scale = m.Groups(3).Value
                 Return New ColumnType(DecimalN, length) With {.Precision = precision, .Scale = If(scale = "", 0, CInt(scale))}
             Case Else
-                Return New ColumnType(NVarChar, If(hasSize, size * 2, If(m.Groups(2).Value = "MAX", Plp, 8000)))
+                Return New ColumnType(NVarChar, If(hasSize, size * 2, 8000))
         End Select
     End Function
 
     ' For a computed column, from its values: whole numbers as INT (COUNT is read with CInt/CDec)
-    ' or BIGINT when one does not fit, other numbers as FLOAT, anything else as NVARCHAR.
+    ' or BIGINT when one does not fit, anything else as NVARCHAR.
     Shared Function FromValues(values As List(Of Object)) As ColumnType
         Dim present = values.Where(Function(v) v IsNot DBNull.Value).ToList()
         If present.Count > 0 AndAlso present.All(Function(v) TypeOf v Is Long) Then
             Dim fits = present.All(Function(v) CLng(v) >= Integer.MinValue AndAlso CLng(v) <= Integer.MaxValue)
             Return New ColumnType(IntN, If(fits, 4, 8))
         End If
-        If present.Count > 0 AndAlso present.All(Function(v) TypeOf v Is Long OrElse TypeOf v Is Double) Then
-            Return New ColumnType(FltN, 8)
-        End If
         Return New ColumnType(NVarChar, 2)
     End Function
 
-    ' SQLite does not enforce lengths: widen an NVARCHAR to its longest value, past 8000 bytes to nvarchar(max).
+    ' SQLite does not enforce lengths: widen an NVARCHAR to its longest value.
     Sub FitText(values As List(Of Object))
-        If Token <> NVarChar OrElse Length = Plp Then Return
+        If Token <> NVarChar Then Return
         For Each v In values
             If v IsNot DBNull.Value Then Length = Math.Max(Length, Convert.ToString(v, Invariant).Length * 2)
         Next
-        If Length > 8000 Then Length = Plp
     End Sub
 
     Sub WriteTypeInfo(w As TokenWriter)
@@ -82,8 +72,6 @@ Public Class ColumnType
             w.U8(Length)
             Select Case Token
                 Case IntN : w.Raw(BitConverter.GetBytes(Convert.ToInt64(value, Invariant)).Take(Length).ToArray())
-                Case BitN : w.U8(If(CBool(value), 1, 0))
-                Case FltN : w.Raw(BitConverter.GetBytes(Convert.ToDouble(value, Invariant)))
                 Case DateTimeN ' days since 1900-01-01, then 1/300 s since midnight
                     Dim d = Convert.ToDateTime(value, Invariant)
                     w.I32((d.Date - New Date(1900, 1, 1)).Days)
@@ -99,20 +87,14 @@ Public Class ColumnType
         End If
     End Sub
 
-    ' NVARCHAR: NULL is length 0xFFFF; nvarchar(max) sends total length, one chunk, terminator.
+    ' NVARCHAR: NULL is length 0xFFFF.
     Private Sub WriteText(w As TokenWriter, value As Object)
         If value Is DBNull.Value Then
-            If Length = Plp Then w.I64(-1) Else w.U16(&HFFFF)
+            w.U16(&HFFFF)
             Return
         End If
         Dim bytes = Encoding.Unicode.GetBytes(Convert.ToString(value, Invariant))
-        If Length <> Plp Then
-            w.U16(bytes.Length)
-            w.Raw(bytes)
-        Else
-            w.I64(bytes.Length)
-            If bytes.Length > 0 Then w.I32(bytes.Length) : w.Raw(bytes)
-            w.I32(0)
-        End If
+        w.U16(bytes.Length)
+        w.Raw(bytes)
     End Sub
 End Class

@@ -1,7 +1,7 @@
 ' SqlServerStandIn: a stand-in for Microsoft SQL Server that speaks just the TDS that Mono's
 ' SqlClient uses and runs each statement on SQLite. This file: command line, settings, listener.
 Module Program
-    Private Const Usage As String = "usage: SqlServerStandIn <sqlite-db-file> [--schema <file.sql>] [--port N] [--user U] [--password P]"
+    Private Const Usage As String = "usage: SqlServerStandIn <sqlite-db-file> [--schema <file.sql>]"
 
     Function Main(args As String()) As Integer
         Dim settingsFile = Path.Combine(AppContext.BaseDirectory, "SqlServerStandIn.settings")
@@ -20,7 +20,6 @@ Module Program
             End If
             Select Case args(i)
                 Case "--schema" : schemaFile = args(i + 1)
-                Case "--port", "--user", "--password" : settings(args(i).Substring(2)) = args(i + 1)
                 Case Else
                     If isOption OrElse dbFile IsNot Nothing Then
                         Console.Error.WriteLine(Usage)

@@ -1,12 +1,11 @@
 ' SqlServerStandIn: a stand-in for Microsoft SQL Server that speaks just the TDS that Mono's
 ' SqlClient uses and runs each statement on SQLite. This file: the SQLite database behind it,
-' shared by all client connections one statement (or one transaction) at a time.
+' shared by all client connections one statement at a time.
 
 Public Class SqliteBackend
     Private Shared ReadOnly Invariant As CultureInfo = CultureInfo.InvariantCulture
     Private ReadOnly connection As SqliteConnection
     Private ReadOnly gate As New Object
-    Private transaction As SqliteTransaction
 
     ' Opens the file; a new file gets the schema's statements.
     Sub New(dbFile As String, schemaFile As String)
@@ -28,28 +27,9 @@ Public Class SqliteBackend
         End If
     End Sub
 
-    ' Waits for the shared connection; the thread of a client in a transaction holds it until the end.
+    ' Waits for the shared connection.
     Private Sub Enter()
         If Not Monitor.TryEnter(gate, 20000) Then Throw New StandInError(1222, "Lock request time out period exceeded.")
-    End Sub
-
-    Sub BeginTransaction()
-        Enter()
-        Try
-            transaction = connection.BeginTransaction()
-        Catch
-            Monitor.Exit(gate)
-            Throw
-        End Try
-    End Sub
-
-    Sub EndTransaction(commit As Boolean)
-        Try
-            If commit Then transaction.Commit() Else transaction.Rollback()
-        Finally
-            transaction = Nothing
-            Monitor.Exit(gate)
-        End Try
     End Sub
 
     ' Runs a batch with its @parameters and writes result sets, row counts and the closing DONE.
@@ -66,7 +46,6 @@ Public Class SqliteBackend
         Try
             Using command = connection.CreateCommand()
                 command.CommandText = sql
-                command.Transaction = transaction
                 For Each parameter In parameters
                     command.Parameters.AddWithValue(parameter.Key, ToSqlite(parameter.Value))
                 Next
@@ -142,7 +121,6 @@ Public Class SqliteBackend
             Dim table = TryCast(info("BaseTableName"), String), column = TryCast(info("BaseColumnName"), String)
             If String.IsNullOrEmpty(table) OrElse String.IsNullOrEmpty(column) Then Continue For
             Using command = connection.CreateCommand()
-                command.Transaction = transaction
                 command.CommandText = "SELECT type FROM pragma_table_info($table) WHERE name = $column COLLATE NOCASE"
                 command.Parameters.AddWithValue("$table", table)
                 command.Parameters.AddWithValue("$column", column)

@@ -20,7 +20,7 @@ Public Class App
 
 			Dim sConfigFile As String = CType(Configuration.Provider, ConfigurationFileConfigurationProvider(Of AppConfig)).ConfigurationFile
 
-			Dim sBackupFile As String = Path.Combine(Path.GetDirectoryName(sConfigFile), String.Format("{0}_{1}", sConfigFile, Now.ToString("yyyymmdd_HHmmss")))
+			Dim sBackupFile As String = Path.Combine(Path.GetDirectoryName(sConfigFile), String.Format("{0}_{1}", sConfigFile, Now.ToString("yyyyMMdd_HHmmss")))
 
 
 			' Save the problem config file off for later inspection (if necessary) and create a fresh one with defaults

@@ -25,7 +25,7 @@ Partial Class frmMain
         Me.colDescription = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.colIPAddress = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.colActivationKey = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
-        Me.colLicence = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
+        Me.colLicense = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.colOnLine = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.colEnabled = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.colRunning = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
@@ -44,7 +44,7 @@ Partial Class frmMain
         '
         'lvwStations
         '
-        Me.lvwStations.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.colName, Me.colDescription, Me.colIPAddress, Me.colActivationKey, Me.colLicence, Me.colOnLine, Me.colEnabled, Me.colRunning, Me.colLastTransaction})
+        Me.lvwStations.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.colName, Me.colDescription, Me.colIPAddress, Me.colActivationKey, Me.colLicense, Me.colOnLine, Me.colEnabled, Me.colRunning, Me.colLastTransaction})
         Me.lvwStations.Dock = System.Windows.Forms.DockStyle.Fill
         Me.lvwStations.FullRowSelect = True
         Me.lvwStations.GridLines = True
@@ -77,10 +77,10 @@ Partial Class frmMain
         Me.colActivationKey.Text = "Activation Key"
         Me.colActivationKey.Width = 120
         '
-        'colLicence
+        'colLicense
         '
-        Me.colLicence.Text = "Licence"
-        Me.colLicence.Width = 55
+        Me.colLicense.Text = "License"
+        Me.colLicense.Width = 55
         '
         'colOnLine
         '
@@ -199,7 +199,7 @@ Partial Class frmMain
     Friend WithEvents colDescription As ColumnHeader
     Friend WithEvents colIPAddress As ColumnHeader
     Friend WithEvents colActivationKey As ColumnHeader
-    Friend WithEvents colLicence As ColumnHeader
+    Friend WithEvents colLicense As ColumnHeader
     Friend WithEvents colOnLine As ColumnHeader
     Friend WithEvents colEnabled As ColumnHeader
     Friend WithEvents colRunning As ColumnHeader

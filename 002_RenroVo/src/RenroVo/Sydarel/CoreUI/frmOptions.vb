@@ -123,7 +123,7 @@ Public Class frmOptions
             End Using
             MessageBox.Show(Me, "The database connection succeeded.", "Test Database Connection", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As Exception
-            MessageBox.Show(Me, "The database connection failed: " & ex.Message, "Test Database Connection", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(Me, "The database connection failed: " & ex.Message.Split(ControlChars.Lf)(0).TrimEnd(), "Test Database Connection", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
 
     End Sub

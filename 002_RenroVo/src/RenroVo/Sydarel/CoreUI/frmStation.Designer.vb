@@ -109,7 +109,7 @@ Partial Class frmStation
         Me.lblLicenseKey.Name = "lblLicenseKey"
         Me.lblLicenseKey.Size = New System.Drawing.Size(65, 13)
         Me.lblLicenseKey.TabIndex = 8
-        Me.lblLicenseKey.Text = "Licence Key"
+        Me.lblLicenseKey.Text = "License Key"
         '
         'txtLicenseKey
         '
