@@ -1,3 +1,4 @@
+Imports System.IO
 Imports RenleTro.GalaxyTrack.Sydarel.Core
 Imports RenroVo.Sydarel.Core
 
@@ -37,9 +38,14 @@ Module StationManagerTests
         idle.LastTxTime = DateTime.Now.AddSeconds(-46)
         LogOnStation()
         manager.Events.Clear()
+        Dim logDir As String = Path.Combine(WorkDir, "manager-eventlog")
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & logDir)
+        RenleTro.Logger.AppLogger.Add(New RenleTro.Logger.WindowsEventLogLogger(RenleTro.Logger.LogLevel.Info, "GalaxyTrack Tests", "GalaxyTrack"))
 
         manager.CheckIdle()
+        RenleTro.Logger.AppLogger.Clear()
         Check(Not idle.IsOnLine, "offline")
+        Check(String.Join(vbLf, Directory.GetFiles(Path.Combine(logDir, "GalaxyTrack")).Select(AddressOf File.ReadAllText)).Contains("Marking " & Station & ":"), "the offline message names the station")
         Check(manager.Events.Contains("ConnectionStatus " & Station), "ConnectionStatus raised")
         Check(Sql("SELECT AuthToken FROM StationMaster WHERE Name = @n", "@n", Station) Is DBNull.Value, "its token cleared")
 

@@ -61,8 +61,7 @@ Module StationTests
 
     Public Sub LogOrderFulfillmentReplacesTheOrdersRowsWithItsTags()
         Dim token As String = LogOnStation()
-        ' DeleteOrderInfo succeeds only when it deletes exactly one earlier row of the order.
-        Sql("INSERT INTO GetOneBox (CustNumC, ItemNumber) VALUES (@o, @i)", "@o", 990001D, "@i", "EARLIER")
+        ' The order's first fulfilment: no earlier rows to delete.
         Dim order As New GalaxyOrder With {.CustOrderNumber = 990001D}
         order.ItemList.Add(New TagObservation With {.ItemNumber = "ITEM-1", .EPCData = "3034257BF400B7800004CB2F", .TagTID = "TID-1", .StationName = Station,
                            .SGTIN96Tag = New SGTIN96 With {.FilterValue = 1, .PartitionValue = 5, .CompanyPrefix = 614141, .ItemReference = 812345, .SerialNumber = 6789}})
@@ -75,8 +74,9 @@ Module StationTests
         Check(Sql("SELECT AddDateTime FROM GetOneBox WHERE TagTID = @t", "@t", "TID-2") IsNot DBNull.Value, "add time")
         Check(Sql("SELECT SerNum FROM GetOneBox WHERE TagTID = @t", "@t", "TID-2") Is DBNull.Value, "no SGTIN values")
 
-        ' Now two rows stand, so the delete is not "exactly one" and nothing is written.
-        AreEqual(ErrorCode.DBUpdateFail, StationService().LogOrderFulfillment(token, order).ErrCode, "second fulfilment")
+        ' Logged again, its two earlier rows are replaced.
+        Check(Not StationService().LogOrderFulfillment(token, order).IsError, "second fulfilment")
+        AreEqual(2, CInt(Sql("SELECT COUNT(*) FROM GetOneBox WHERE CustNumC = @o", "@o", 990001D)), "rows after the second")
     End Sub
 
     Public Sub GetOrderInformationFromGetRFIDCount()

@@ -70,11 +70,11 @@ Friend Module CallD365
                 d365AccessToken = responseString.Substring(StartToken + 16,
                                                            responseString.Length - StartToken - 18)
                 StartToken = responseString.IndexOf("""expires_in"":")
-                ' Reads exactly 4 characters after "expires_in":.
-                Dim tokenDuration As String = responseString.Substring(StartToken + 13, 4)
+                ' Reads the value after "expires_in": up to the next comma or brace, quoted or not.
+                Dim tokenDuration As String = responseString.Substring(StartToken + 13).Split(","c, "}"c)(0).Trim(" "c, """"c)
                 StartToken = responseString.IndexOf("""expires_on"":")
-                ' Reads exactly 10 characters, epoch seconds, after "expires_on":.
-                accessTokenExpiresAt = CInt(responseString.Substring(StartToken + 13, 10))
+                ' Reads the value, epoch seconds, after "expires_on": in the same way.
+                accessTokenExpiresAt = CInt(responseString.Substring(StartToken + 13).Split(","c, "}"c)(0).Trim(" "c, """"c))
                 ' Net effect is expiry = timeNow + expires_in, measured on the local clock.
                 ' Example: timeNow 1000, expires_on 4700, expires_in 3599 gives offset 101 and
                 ' expiry 4599.
@@ -93,7 +93,7 @@ Friend Module CallD365
 
         Try
             AppLogger.LogMsg(LogLevel.Debug, "Get the dealer site information from D365")
-            Dim clientdata As String = "<?xml version=""1.0"" encoding=""Unicode""?>" &
+            Dim clientdata As String = "<?xml version=""1.0"" encoding=""utf-8""?>" &
                         "<clientinfo xmlns=""http://crm-vendor.example/crm/clientinfo"">" &
                         "<tableNumber>" & TableNumber & "</tableNumber>" &
                         "</clientinfo>"
@@ -108,17 +108,19 @@ Friend Module CallD365
                 ReturnStatus = Integer.Parse(httpResponse.Content.ReadAsStringAsync().Result)
             Else
                 '
-                'write to the log
-                '   pass back the ErrorCode
+                'write the status code to the log
+                '   pass back -3, so the caller asks again
                 ReturnStatus = -3
                 AppLogger.LogMsg(LogLevel.Error, "ClientInfo error: {0}",
-                                         httpResponse.IsSuccessStatusCode)
+                                         httpResponse.StatusCode)
             End If
         Catch exSendingWebRequest As Exception
             ReturnStatus = -3
             AppLogger.LogMsg(LogLevel.Error, "Exception while sending web request for clientInfo: {0}",
                                      exSendingWebRequest.Message)
         End Try
+        httpClient.Dispose()
+        oHandler.Dispose()
         LastResult = ReturnStatus
         Return ReturnStatus
 

@@ -114,7 +114,7 @@ Public Class GalaxyTrackCoreSvc
                     ' DBUpdateFail and the exception message.
                     stnRecord = GetStationByActivationKey(conn, ActToken.Key)
                     If stnRecord.IsError Then
-                        If stnRecord.ErrCode = ErrorCode.DBReadFail Then
+                        If stnRecord.ErrCode = ErrorCode.StationInfoNotFound Then
                             resp.SetError(ErrorCode.StationInfoNotFound, TextResources.NoStationRecord)
                             AppLogger.LogMsg(LogLevel.Error, TextResources.UnAuthStn2, RemoteIP, ActToken)
                         Else
@@ -158,9 +158,9 @@ Public Class GalaxyTrackCoreSvc
                         End If
                     End If
                     ' Subscribers are told about every authentication attempt that reached the
-                    ' database, failed ones included. The second argument is the lookup's error
-                    ' state.
-                    RaiseEvent ClientConnectionChanged(stnRecord, Not stnRecord.IsError)
+                    ' database, failed ones included. The second argument is whether the station
+                    ' was authenticated.
+                    RaiseEvent ClientConnectionChanged(stnRecord, Not resp.IsError)
                 Else
                     resp.SetError(ErrorCode.DBUpdateFail, TextResources.NoDBConnection)
                 End If
@@ -276,7 +276,7 @@ Public Class GalaxyTrackCoreSvc
                             End If
 
                         End While
-
+                        myWebservice.Close()
 
 
                     End If
@@ -333,9 +333,8 @@ Public Class GalaxyTrackCoreSvc
                         resp.ClearError()
                         RaiseEvent ClientTransactionReceived(stnRecord, TextResources.LogOrderCall)
                         Try
-                            ' DeleteOrderInfo returns True only when exactly one row was deleted.
-                            ' An order with no earlier rows, or with several, counts as a delete
-                            ' failure here.
+                            ' DeleteOrderInfo returns True when the delete ran, whether it found no
+                            ' earlier rows of the order, one or several.
                             Success = CBool(DeleteOrderInfo(conn, Order))
                         Catch ex As Exception
                             AppLogger.LogMsg(LogLevel.Error, TextResources.ExceptionMsg, ex.ToString())
@@ -526,9 +525,9 @@ Public Class GalaxyTrackCoreSvc
                 cmd.Parameters.Add(SqlConnectionManager.AsSqlParameter(TextResources.SubSystemFName, TextResources.GTrackSubsystem, 50, True))
                 cmd.Parameters.Add(SqlConnectionManager.AsSqlParameter(TextResources.IdddFName, Date.Now))
                 cmd.Parameters.Add(SqlConnectionManager.AsSqlParameter(TextResources.AdddatetimeFName, Date.Now))
-                ' ExecuteNonQuery returns the number of rows affected, and success here means
-                ' exactly one.
-                success = cmd.ExecuteNonQuery = 1
+                ' ExecuteNonQuery returns the number of rows affected; an order may have none, one
+                ' or several earlier rows, so any count is a success.
+                success = cmd.ExecuteNonQuery >= 0
             End Using 'using cmd
         Catch ex As Exception
             success = False
@@ -1007,7 +1006,6 @@ Public Class GalaxyTrackCoreSvc
                 cmd.Parameters.AddWithValue(TextResources.OperatorIDFName, UserId)
                 RetVal = cmd.ExecuteNonQuery = 1
             End Using
-            RetVal = True
         Catch ex As Exception
             RetVal = False
             AppLogger.LogMsg(LogLevel.Error, TextResources.GetOrdInfoDBFail, ex)

@@ -53,7 +53,9 @@ Public Class StationManager
     Public Function GetStationList() As List(Of StationInfo)
         Dim stnInfoList As List(Of StationInfo)
         stnInfoList = New List(Of StationInfo)
-        stnInfoList.AddRange(mStnInfoList)
+        SyncLock mStnInfoList
+            stnInfoList.AddRange(mStnInfoList)
+        End SyncLock
         Return stnInfoList
     End Function
 
@@ -140,6 +142,7 @@ Public Class StationManager
         RemoveHandler GalaxyTrackCoreSvc.ClientTransactionReceived, AddressOf OnClientTransaction
         RemoveHandler GalaxyTrackCoreSvc.ClientConnectionChanged, AddressOf OnClientConnectionChanged
 
+        If mCheckForIdleStationsTimer IsNot Nothing Then mCheckForIdleStationsTimer.Dispose()
         CloseAllStations()
         RemoveAllStations()
 
@@ -214,7 +217,6 @@ Public Class StationManager
                                 stnInfo.StnMaster.LicenseKey = stnMaster.LicenseKey
                                 RaiseEvent StationChanged(StationEventType.Changed, stnInfo)
                             End If
-                            RaiseEvent StationChanged(StationEventType.Changed, stnInfo)
                             stnActive = True
                             Exit For
                         End If
@@ -357,7 +359,7 @@ Public Class StationManager
                             stnStatus = New StationStatus()
                             stnStatus.Copy(stnInfo.StnStatus)
                             stnStatus.IsOnLine = False
-                            LogMsg(LogLevel.Message, "Marking {0}:{1} offline after {2}:{3} (>= {4}:{5})", stnInfo.LastTxTime.Minute.ToString, stnInfo.LastTxTime.Second.ToString, tCutoff.Minute.ToString, tCutoff.Second.ToString)
+                            LogMsg(LogLevel.Message, "Marking {0}:{1} offline after {2}:{3} (>= {4}:{5})", stnInfo.StnMaster.Name, stnInfo.StnMaster.IPAddress, stnInfo.LastTxTime.Minute.ToString, stnInfo.LastTxTime.Second.ToString, tCutoff.Minute.ToString, tCutoff.Second.ToString)
                             ' Runs while mStnInfoList is locked. The nested LookupStationByName
                             ' takes the same lock again on this thread, which Monitor allows.
                             OnStationStatusUpdate(stnInfo, stnStatus)

@@ -3,8 +3,7 @@
 Module D365Services
     Private ReadOnly IssuedTokens As New HashSet(Of String)
 
-    ' CallD365 parses this reply by hand: expires_in must be 4 digits, expires_on 10 digits,
-    ' and access_token must be the last field (the body ends with "}).
+    ' CallD365 parses this reply by hand: access_token must be the last field (the body ends with "}).
     Sub Token(ctx As HttpListenerContext, body As String)
         Dim form = HttpUtility.ParseQueryString(body)
         If form("grant_type") <> "client_credentials" OrElse form("client_id") <> Settings("ClientInfoclientID") OrElse
@@ -19,7 +18,7 @@ Module D365Services
               expiresOn & ",""access_token"":""" & token & """}")
     End Sub
 
-    ' The body declares encoding="Unicode" but arrives as UTF-8; parsing it as a string ignores that.
+    ' The body arrives as UTF-8 and declares so.
     Sub ClientInfo(ctx As HttpListenerContext, body As String)
         Dim auth = If(ctx.Request.Headers("Authorization"), "")
         If Not auth.StartsWith("Bearer ", StringComparison.OrdinalIgnoreCase) OrElse Not IssuedTokens.Contains(auth.Substring(7).Trim()) Then

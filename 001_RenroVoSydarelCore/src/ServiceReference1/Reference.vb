@@ -92,8 +92,8 @@ Namespace ServiceReference1
         
         ''' <summary>
         ''' Returns the tag count, -2 when the channel returns no response object, and -3 when
-        ''' anything in the Try throws. That includes the logging call after a valid answer. Callers
-        ''' must test for negatives before using the value as a count.
+        ''' anything in the Try throws, which is logged. That includes the logging call after a valid
+        ''' answer. Callers must test for negatives before using the value as a count.
         ''' </summary>
         Public Overloads Function getContainerLineRFIDSum(ByVal CallContext As RenroVo.Sydarel.Core.ServiceReference1.CallContext, ByVal _containerId As String) As Integer
             Try
@@ -112,6 +112,7 @@ Namespace ServiceReference1
                 RenleTro.Logger.AppLogger.LogMsg(RenleTro.Logger.LogLevel.DEBG, "response: {0}", retVal.response.ToString())
                 Return retVal.response
             Catch ex As Exception
+                RenleTro.Logger.AppLogger.LogMsg(RenleTro.Logger.LogLevel.Error, "getContainerLineRFIDSum: {0}", ex.Message)
                 Return -3
             End Try
         End Function

@@ -24,14 +24,14 @@ Public Class App
 
 
 			' Save the problem config file off for later inspection (if necessary) and create a fresh one with defaults
-			File.Move(sConfigFile, sBackupFile)
+			If File.Exists(sConfigFile) Then File.Move(sConfigFile, sBackupFile)
 			' A new instance is used because the failed one may hold partly loaded values. The old
 			' file has been moved away, so Initialize finds none.
 			Configuration = New AppConfig()
 			Configuration.Initialize()
 
 			' Log that we did this
-			AppLogger.LogMsgUncond(LogLevel.LogWarning, "Settings file [{0}] may have been corrupt.  It has been backed up and defaults restored", ex)
+			AppLogger.LogMsgUncond(LogLevel.LogWarning, "Settings file [{0}] may have been corrupt.  It has been backed up and defaults restored", sConfigFile)
 
 		End Try
 
