@@ -27,6 +27,10 @@ Module Runner
     Private mOrderServices As Process
 
     Function Main() As Integer
+        ' The forms are made on this thread, which also waits on the stations' calls. Under Mono,
+        ' such a call may post part of its answer to the forms' synchronization context, which
+        ' the waiting thread never runs, and time out; so none is installed.
+        WindowsFormsSynchronizationContext.AutoInstall = False
         RepoRoot = AppDomain.CurrentDomain.BaseDirectory
         Do Until File.Exists(Path.Combine(RepoRoot, "Directory.Build.props"))
             RepoRoot = Path.GetDirectoryName(RepoRoot.TrimEnd(Path.DirectorySeparatorChar))
