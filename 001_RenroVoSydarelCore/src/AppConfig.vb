@@ -20,9 +20,9 @@ Public Class AppConfig
         End If
 
         Dim provider As New ConfigurationFileConfigurationProvider(Of AppConfig)()
-        provider.ConfigurationSection = TextResources.DBSProv
+        provider.ConfigurationSection = TextResources.ConfigSectionName
         provider.ConfigurationFile = IO.Path.Combine(GlobalFunctions.GetAppFolder, TextResources.SydarelConfig)
-        provider.EncryptionKey = TextResources.LikeINeedTheFName
+        provider.EncryptionKey = TextResources.ConfigEncryptionKey
         provider.PropertiesToEncrypt = "SQLGalaxyTrackUser,SQLGalaxyTrackPassword"
         Return provider
     End Function

@@ -29,7 +29,7 @@ Public Class GalaxyTrackCoreSvc
     ''' One status object is shared by all instances. It tracks whether the configured database was
     ''' last reachable.
     ''' </summary>
-    Private Shared _svcStatus As New ServiceStatus(TextResources.SvcName)
+    Private Shared _svcStatus As New ServiceStatus(TextResources.DBServiceName)
 
 
 #Region "Public Methods"
@@ -50,7 +50,7 @@ Public Class GalaxyTrackCoreSvc
                     stnRecord = GetStationByToken(conn, AuthToken)
                     If stnRecord IsNot Nothing AndAlso Not stnRecord.IsError Then
                         If Not ClearStationAuthorization(conn, stnRecord) Then
-                            AppLogger.LogMsg(LogLevel.Warn, TextResources.SoftwareUpgradeFail, _
+                            AppLogger.LogMsg(LogLevel.Warn, TextResources.ClearAuthFail, _
                                              stnRecord.ToString())
                         End If
                         RaiseEvent ClientConnectionChanged(stnRecord, False)
@@ -75,9 +75,9 @@ Public Class GalaxyTrackCoreSvc
             End If
 
             Dim p As New Westwind.Utilities.Configuration.ConfigurationFileConfigurationProvider(Of AppConfig)
-            p.ConfigurationSection = TextResources.DBSProv
+            p.ConfigurationSection = TextResources.ConfigSectionName
             p.ConfigurationFile = System.IO.Path.Combine(GlobalFunctions.GetAppFolder, TextResources.SydarelConfig)
-            p.EncryptionKey = TextResources.LikeINeedTheFName
+            p.EncryptionKey = TextResources.ConfigEncryptionKey
             p.PropertiesToEncrypt = "SQLGalaxyTrackUser;SQLGalaxyTrackPassword"
 
             AppLogger.LogMsg(LogLevel.Info, TextResources.NewDBConfigComplete)
@@ -116,7 +116,7 @@ Public Class GalaxyTrackCoreSvc
                     If stnRecord.IsError Then
                         If stnRecord.ErrCode = ErrorCode.StationInfoNotFound Then
                             resp.SetError(ErrorCode.StationInfoNotFound, TextResources.NoStationRecord)
-                            AppLogger.LogMsg(LogLevel.Error, TextResources.UnAuthStn2, RemoteIP, ActToken)
+                            AppLogger.LogMsg(LogLevel.Error, TextResources.UnAuthStnUnknownKey, RemoteIP, ActToken)
                         Else
                             resp.SetError(stnRecord.ErrCode, stnRecord.ErrMsg)
                         End If
@@ -298,8 +298,8 @@ Public Class GalaxyTrackCoreSvc
                     AppLogger.LogMsg(LogLevel.Info, TextResources.ItemOrderInfoPopulateOK, resp.Order.OrderNumber, direct_item.ItemNumber, RFID_Count.ToString)
 
                 Catch ex As Exception
-                    AppLogger.LogMsg(LogLevel.Error, TextResources.ItemOrderInfoFail1, resp.Order.OrderNumber, RFID_Count.ToString, ex.Message)
-                    resp.SetError(ErrorCode.OrderInfoNotFound, String.Format(TextResources.ItemOrderInfoFail2, CustomerOrderNo.ToString))
+                    AppLogger.LogMsg(LogLevel.Error, TextResources.ItemOrderInfoLogFail, resp.Order.OrderNumber, RFID_Count.ToString, ex.Message)
+                    resp.SetError(ErrorCode.OrderInfoNotFound, String.Format(TextResources.ItemOrderInfoNotFound, CustomerOrderNo.ToString))
                 End Try
 
 
@@ -549,7 +549,7 @@ Public Class GalaxyTrackCoreSvc
                  & "(CustNumC, SubSystem, Iddd, ItemNumber, EpcData, TagTID, FilterVal, PartitionVal," _
                  & " CompanyPrefix, ItemRef, SerNum, OperatorID, AddDateTime) VALUES (@" & _
                   TextResources.CustomerNumFName & ",@" & TextResources.SubSystemFName & ",@" & TextResources.IdddFName & ",@" & TextResources.ItemNumberFName & ",@" & TextResources.EPCDataFName & ",@" & TextResources.TagTIDFName & _
-                 ",@" & TextResources.FilterValFName & ",@" & TextResources.PartitionValFName & ",@" & TextResources.CompanyPrefixFName & ",@" & TextResources.ItemRefFName & ",@" & TextResources.SerNumFName & _
+                 ",@" & TextResources.FilterValFName & ",@" & TextResources.PartitionValFName & ",@" & TextResources.CompanyPrefixFName & ",@" & TextResources.ItemRefFName & ",@" & TextResources.SerialNumFName & _
                  ",@" & TextResources.OperatorIDFName & ",@" & TextResources.AdddatetimeFName & ")"
 
                 Dim pCustOrderNo As New SqlParameter("@" & TextResources.CustomerNumFName, SqlDbType.Decimal, 20)
@@ -644,7 +644,7 @@ Public Class GalaxyTrackCoreSvc
                 End Using
             End Using
         Catch ex As Exception
-            AppLogger.LogMsg(LogLevel.Error, TextResources.StationInfoFail3, ex)
+            AppLogger.LogMsg(LogLevel.Error, TextResources.StationReadFail, ex)
             NoStnRec.SetError(ErrorCode.DBUpdateFail, ex.Message)
         End Try
 
@@ -679,7 +679,7 @@ Public Class GalaxyTrackCoreSvc
                 End Using
             End Using
         Catch ex As Exception
-            AppLogger.LogMsg(LogLevel.Error, TextResources.StationInfoFail3, ex)
+            AppLogger.LogMsg(LogLevel.Error, TextResources.StationReadFail, ex)
         End Try
 
         Return NoStnRec
@@ -708,7 +708,7 @@ Public Class GalaxyTrackCoreSvc
             End Using
         Catch ex As Exception
             RetVal = False
-            AppLogger.LogMsg(LogLevel.Error, TextResources.FailToSync, SMRecord.ToString(), ex.Message)
+            AppLogger.LogMsg(LogLevel.Error, TextResources.ClearAuthDBFail, SMRecord.ToString(), ex.Message)
         End Try
 
         Return RetVal
@@ -738,7 +738,7 @@ Public Class GalaxyTrackCoreSvc
             End Using
         Catch ex As Exception
             RetVal = False
-            AppLogger.LogMsg(LogLevel.Error, TextResources.StationInfoFail4, ex.Message)
+            AppLogger.LogMsg(LogLevel.Error, TextResources.StationAuthSaveFail, ex.Message)
         End Try
 
         Return RetVal
