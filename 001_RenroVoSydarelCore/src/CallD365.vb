@@ -22,7 +22,7 @@ Friend Module CallD365
         End Try
     End Function
 
-    Public Async Function SyncClockAsync(ByVal TableNumber As String) As Task(Of Integer)
+    Public Async Function GetRFIDCountAsync(ByVal TableNumber As String) As Task(Of Integer)
         Dim ReturnStatus As Integer
 
         Dim oHandler As New System.Net.Http.WebRequestHandler
@@ -30,7 +30,7 @@ Friend Module CallD365
 
         Dim timeNow As Integer = ConvertToEpoch(Now)
         Dim AesCypher As New System.Security.Cryptography.AesManaged
-        Dim Iv As Byte() = System.Text.Encoding.ASCII.GetBytes("ENCRYPTION_KEY_PLACEHOLDER_32B__")
+        Dim EncryptionKey As Byte() = System.Text.Encoding.ASCII.GetBytes("ENCRYPTION_KEY_PLACEHOLDER_32B__")
         Dim ClientInfoAddress As String
 
         'get an access token if we expire in the next three seconds or we do not have one
@@ -47,13 +47,13 @@ Friend Module CallD365
             Dim ClientInfoSecret As String = AppSettings(“ClientInfoSecret”)
             Dim pmgtclientID As String = AppSettings(“PMGTclientID”)
 
-            ClientInfoclientID = Encryption.DecryptString(ClientInfoclientID, Iv, False)
-            ClientInfoSecret = Encryption.DecryptString(ClientInfoSecret, Iv, False)
-            pmgtclientID = Encryption.DecryptString(pmgtclientID, Iv, False)
+            ClientInfoclientID = Encryption.DecryptString(ClientInfoclientID, EncryptionKey, False)
+            ClientInfoSecret = Encryption.DecryptString(ClientInfoSecret, EncryptionKey, False)
+            pmgtclientID = Encryption.DecryptString(pmgtclientID, EncryptionKey, False)
 
             st = "client_id=" & ClientInfoclientID & "&client_secret=" & ClientInfoSecret & "&grant_type=client_credentials&resource=" & pmgtclientID
-            ClientInfoAddress = Encryption.DecryptString(ClientInfoAddress, Iv, False)
-            Authority = Encryption.DecryptString(Authority, Iv, False)
+            ClientInfoAddress = Encryption.DecryptString(ClientInfoAddress, EncryptionKey, False)
+            Authority = Encryption.DecryptString(Authority, EncryptionKey, False)
 
             AppLogger.LogMsg(LogLevel.Debug, “Is a New Bearer token needed”)
 

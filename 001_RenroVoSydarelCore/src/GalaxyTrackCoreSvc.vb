@@ -207,7 +207,7 @@ Public Class GalaxyTrackCoreSvc
         Dim resp As New CoreOrderResponse(ErrorCode.Unknown, TextResources.GenericError)
         Dim stnRecord As StationMaster = Nothing
 
-        Dim lthOrder As SydarelOrder = Nothing
+        Dim orderInfo As SydarelOrder = Nothing
         Dim direct_item As SydarelItem = Nothing
 
         Try
@@ -242,7 +242,7 @@ Public Class GalaxyTrackCoreSvc
                         Dim myWebservice As New ServiceReference1.RFIDLabelsServiceClient
 
                         AppLogger.LogMsg(LogLevel.Info, "OrderNo: {0}", CustomerOrderNo)
-                        CallD365.SyncClockAsync(CustomerOrderNo)
+                        CallD365.GetRFIDCountAsync(CustomerOrderNo)
 
                         'Wait for Order to finsh searching in background
                         While rfid_ok = False
@@ -255,7 +255,7 @@ Public Class GalaxyTrackCoreSvc
                                 ' ok done, or restarting 
                                 If RFID_Count = -3 Then
                                     'If Restart is needed
-                                    CallD365.SyncClockAsync(CustomerOrderNo)
+                                    CallD365.GetRFIDCountAsync(CustomerOrderNo)
 
                                     loop_count += 1
                                 Else
@@ -289,11 +289,11 @@ Public Class GalaxyTrackCoreSvc
 
                     direct_item.ItemNumber = "999"
                     direct_item.PickQty = RFID_Count
-                    lthOrder = New SydarelOrder()
-                    lthOrder.OrderNumber = CustomerOrderNo
-                    lthOrder.ItemList.Add(direct_item)
+                    orderInfo = New SydarelOrder()
+                    orderInfo.OrderNumber = CustomerOrderNo
+                    orderInfo.ItemList.Add(direct_item)
 
-                    resp.Order = lthOrder
+                    resp.Order = orderInfo
                     resp.RFID_Count = RFID_Count
                     AppLogger.LogMsg(LogLevel.Info, TextResources.ItemOrderInfoPopulateOK, resp.Order.OrderNumber, direct_item.ItemNumber, RFID_Count.ToString)
 
@@ -618,7 +618,7 @@ Public Class GalaxyTrackCoreSvc
     End Function
 
     Private Function GetStationByActivationKey(ByVal DBConnection As SqlConnection, ByVal ActKey As String) As StationMaster
-        Dim NoStnRec As New StationMaster(ErrorCode.UnknownStation, TextResources.NoStationRecord)
+        Dim stnRecord As New StationMaster(ErrorCode.UnknownStation, TextResources.NoStationRecord)
 
         Try
             Using cmd As SqlCommand = DBConnection.CreateCommand
@@ -628,30 +628,30 @@ Public Class GalaxyTrackCoreSvc
                 cmd.Parameters.AddWithValue(TextResources.ActivationKeyFName, ActKey)
                 Using dr As SqlDataReader = cmd.ExecuteReader()
                     If dr.Read Then
-                        NoStnRec.ClearError()
-                        NoStnRec.Name = SqlConnectionManager.GetStringValue(dr(TextResources.NameFName))
-                        NoStnRec.Description = SqlConnectionManager.GetStringValue(dr(TextResources.DescriptionFName))
-                        NoStnRec.CreationDate = SqlConnectionManager.GetDateValue(dr(TextResources.CreationDateFName))
-                        NoStnRec.ActivationKey = SqlConnectionManager.GetStringValue(dr(TextResources.ActivationKeyFName))
-                        NoStnRec.IPAddress = SqlConnectionManager.GetStringValue(dr(TextResources.IPAddressFName))
-                        NoStnRec.AuthToken = SqlConnectionManager.GetStringValue(dr(TextResources.AuthTokenFName))
-                        NoStnRec.AuthTimestamp = SqlConnectionManager.GetDateValue(dr(TextResources.AuthTimestampFName))
-                        NoStnRec.LicenseKey = SqlConnectionManager.GetStringValue(dr(TextResources.LicenseKeyFName))
-                        NoStnRec.SoftwareVersion = SqlConnectionManager.GetStringValue(dr(TextResources.SoftwareVersionFName), , True)
+                        stnRecord.ClearError()
+                        stnRecord.Name = SqlConnectionManager.GetStringValue(dr(TextResources.NameFName))
+                        stnRecord.Description = SqlConnectionManager.GetStringValue(dr(TextResources.DescriptionFName))
+                        stnRecord.CreationDate = SqlConnectionManager.GetDateValue(dr(TextResources.CreationDateFName))
+                        stnRecord.ActivationKey = SqlConnectionManager.GetStringValue(dr(TextResources.ActivationKeyFName))
+                        stnRecord.IPAddress = SqlConnectionManager.GetStringValue(dr(TextResources.IPAddressFName))
+                        stnRecord.AuthToken = SqlConnectionManager.GetStringValue(dr(TextResources.AuthTokenFName))
+                        stnRecord.AuthTimestamp = SqlConnectionManager.GetDateValue(dr(TextResources.AuthTimestampFName))
+                        stnRecord.LicenseKey = SqlConnectionManager.GetStringValue(dr(TextResources.LicenseKeyFName))
+                        stnRecord.SoftwareVersion = SqlConnectionManager.GetStringValue(dr(TextResources.SoftwareVersionFName), , True)
                     Else
-                        NoStnRec.SetError(ErrorCode.StationInfoNotFound, TextResources.NoStationFound)
+                        stnRecord.SetError(ErrorCode.StationInfoNotFound, TextResources.NoStationFound)
                     End If
                 End Using
             End Using
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.Error, TextResources.StationReadFail, ex)
-            NoStnRec.SetError(ErrorCode.DBUpdateFail, ex.Message)
+            stnRecord.SetError(ErrorCode.DBUpdateFail, ex.Message)
         End Try
 
-        Return NoStnRec
+        Return stnRecord
     End Function
     Private Function GetStationByToken(ByVal DBConnection As SqlConnection, ByVal Token As String) As StationMaster
-        Dim NoStnRec As New StationMaster(ErrorCode.UnknownStation, TextResources.NoStationRecord)
+        Dim stnRecord As New StationMaster(ErrorCode.UnknownStation, TextResources.NoStationRecord)
 
         Try
             Using cmd As SqlCommand = DBConnection.CreateCommand
@@ -663,18 +663,18 @@ Public Class GalaxyTrackCoreSvc
                     If dr.Read Then
                         ' A fresh StationMaster replaces the UnknownStation placeholder. IsError
                         ' is then False only when a row with this exact AuthToken was read.
-                        NoStnRec = New StationMaster()
-                        NoStnRec.Name = SqlConnectionManager.GetStringValue(dr(TextResources.NameFName))
-                        NoStnRec.Description = SqlConnectionManager.GetStringValue(dr(TextResources.DescriptionFName))
-                        NoStnRec.CreationDate = SqlConnectionManager.GetDateValue(dr(TextResources.CreationDateFName))
-                        NoStnRec.ActivationKey = SqlConnectionManager.GetStringValue(dr(TextResources.ActivationKeyFName))
-                        NoStnRec.IPAddress = SqlConnectionManager.GetStringValue(dr(TextResources.IPAddressFName))
-                        NoStnRec.AuthToken = SqlConnectionManager.GetStringValue(dr(TextResources.AuthTokenFName))
-                        NoStnRec.AuthTimestamp = SqlConnectionManager.GetDateValue(dr(TextResources.AuthTimestampFName))
-                        NoStnRec.LicenseKey = SqlConnectionManager.GetStringValue(dr(TextResources.LicenseKeyFName))
-                        NoStnRec.SoftwareVersion = SqlConnectionManager.GetStringValue(dr(TextResources.SoftwareVersionFName), , True)
+                        stnRecord = New StationMaster()
+                        stnRecord.Name = SqlConnectionManager.GetStringValue(dr(TextResources.NameFName))
+                        stnRecord.Description = SqlConnectionManager.GetStringValue(dr(TextResources.DescriptionFName))
+                        stnRecord.CreationDate = SqlConnectionManager.GetDateValue(dr(TextResources.CreationDateFName))
+                        stnRecord.ActivationKey = SqlConnectionManager.GetStringValue(dr(TextResources.ActivationKeyFName))
+                        stnRecord.IPAddress = SqlConnectionManager.GetStringValue(dr(TextResources.IPAddressFName))
+                        stnRecord.AuthToken = SqlConnectionManager.GetStringValue(dr(TextResources.AuthTokenFName))
+                        stnRecord.AuthTimestamp = SqlConnectionManager.GetDateValue(dr(TextResources.AuthTimestampFName))
+                        stnRecord.LicenseKey = SqlConnectionManager.GetStringValue(dr(TextResources.LicenseKeyFName))
+                        stnRecord.SoftwareVersion = SqlConnectionManager.GetStringValue(dr(TextResources.SoftwareVersionFName), , True)
                     Else
-                        NoStnRec = New StationMaster(ErrorCode.StationInfoNotFound, TextResources.StnNotRegistered)
+                        stnRecord = New StationMaster(ErrorCode.StationInfoNotFound, TextResources.StnNotRegistered)
                     End If
                 End Using
             End Using
@@ -682,7 +682,7 @@ Public Class GalaxyTrackCoreSvc
             AppLogger.LogMsg(LogLevel.Error, TextResources.StationReadFail, ex)
         End Try
 
-        Return NoStnRec
+        Return stnRecord
     End Function
 
     ''' <summary>
@@ -1021,7 +1021,7 @@ Public Class GalaxyTrackCoreSvc
     ''' Clears the station's token and session columns through ClearStationAuthorization. The record
     ''' passed in is changed in place.
     ''' </summary>
-    Friend Shared Function SaveStationAuth(ByVal StnMaster As StationMaster) As Boolean
+    Friend Shared Function ClearStationAuth(ByVal StnMaster As StationMaster) As Boolean
         Dim RetVal As Boolean = False
         Try
             Using conn As New SqlConnection(GlobalFunctions.GetConnectionString)

@@ -352,7 +352,7 @@ Public Class StationManager
                 For Each stnInfo As StationInfo In mStnInfoList
                     If stnInfo.IsOnLine Then
                         If stnInfo.LastTxTime.CompareTo(tCutoff) <= 0 Then
-                            GalaxyTrackCoreSvc.SaveStationAuth(stnInfo.StnMaster)
+                            GalaxyTrackCoreSvc.ClearStationAuth(stnInfo.StnMaster)
                             ' A copy of the current status with IsOnLine False goes through the
                             ' normal update path, so logging and events match any other status
                             ' change.
@@ -433,12 +433,12 @@ Public Class StationManager
             mUpdateStationList.Set()
         End If
     End Sub
-    Private Sub OnClientTransaction(StnMaster As StationMaster, CommnadTrans As String)
+    Private Sub OnClientTransaction(StnMaster As StationMaster, TransactionType As String)
         Dim stnInfo As StationInfo
 
         stnInfo = LookupStationByName(StnMaster.Name)
         If stnInfo IsNot Nothing Then
-            stnInfo.LogTransaction(CommnadTrans)
+            stnInfo.LogTransaction(TransactionType)
             stnInfo.StnMaster = StnMaster
         Else
             mUpdateStationList.Set()

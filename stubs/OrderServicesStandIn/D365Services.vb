@@ -1,5 +1,5 @@
 ' Stand-in for the customer's D365 OAuth token service (POST /oauth2/token) and ClientInfo
-' service (POST /clientinfo), as called by Core's CallD365.SyncClockAsync.
+' service (POST /clientinfo), as called by Core's CallD365.GetRFIDCountAsync.
 Module D365Services
     Private ReadOnly IssuedTokens As New HashSet(Of String)
 
