@@ -25,11 +25,9 @@ Friend Module CallD365
     Public Async Function GetRFIDCountAsync(ByVal TableNumber As String) As Task(Of Integer)
         Dim ReturnStatus As Integer
 
-        Dim oHandler As New System.Net.Http.WebRequestHandler
         Dim httpClient As New System.Net.Http.HttpClient
 
         Dim timeNow As Integer = ConvertToEpoch(Now)
-        Dim AesCypher As New System.Security.Cryptography.AesManaged
         Dim EncryptionKey As Byte() = System.Text.Encoding.ASCII.GetBytes("ENCRYPTION_KEY_PLACEHOLDER_32B__")
         Dim ClientInfoAddress As String
 
@@ -58,7 +56,7 @@ Friend Module CallD365
             AppLogger.LogMsg(LogLevel.Debug, “Is a New Bearer token needed”)
 
             ' Refresh when the token has expired or has fewer than 3 seconds left.
-            If timeNow >= accessTokenExpiresAt Or CInt(accessTokenExpiresAt - timeNow) < 3 Then
+            If timeNow >= accessTokenExpiresAt Or accessTokenExpiresAt - timeNow < 3 Then
                 httpContent = New System.Net.Http.StringContent(st, Text.Encoding.UTF8, “application/x-www-form-urlencoded”)
                 httpResponse = Await httpClient.PostAsync(Authority, httpContent)
 
@@ -120,7 +118,6 @@ Friend Module CallD365
                                      exSendingWebRequest.Message)
         End Try
         httpClient.Dispose()
-        oHandler.Dispose()
         LastResult = ReturnStatus
         Return ReturnStatus
 

@@ -74,12 +74,6 @@ Public Class GalaxyTrackCoreSvc
                 System.IO.Directory.CreateDirectory(GlobalFunctions.GetAppFolder)
             End If
 
-            Dim p As New Westwind.Utilities.Configuration.ConfigurationFileConfigurationProvider(Of AppConfig)
-            p.ConfigurationSection = TextResources.ConfigSectionName
-            p.ConfigurationFile = System.IO.Path.Combine(GlobalFunctions.GetAppFolder, TextResources.SydarelConfig)
-            p.EncryptionKey = TextResources.ConfigEncryptionKey
-            p.PropertiesToEncrypt = "SQLGalaxyTrackUser;SQLGalaxyTrackPassword"
-
             AppLogger.LogMsg(LogLevel.Info, TextResources.NewDBConfigComplete)
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.Error, TextResources.ExceptionMsg, ex.ToString())
@@ -335,7 +329,7 @@ Public Class GalaxyTrackCoreSvc
                         Try
                             ' DeleteOrderInfo returns True when the delete ran, whether it found no
                             ' earlier rows of the order, one or several.
-                            Success = CBool(DeleteOrderInfo(conn, Order))
+                            Success = DeleteOrderInfo(conn, Order)
                         Catch ex As Exception
                             AppLogger.LogMsg(LogLevel.Error, TextResources.ExceptionMsg, ex.ToString())
                         End Try
@@ -511,7 +505,7 @@ Public Class GalaxyTrackCoreSvc
     ''' <param name="PickOrder"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function DeleteOrderInfo(ByVal DBConnection As SqlConnection, ByVal PickOrder As GalaxyOrder)
+    Private Function DeleteOrderInfo(ByVal DBConnection As SqlConnection, ByVal PickOrder As GalaxyOrder) As Boolean
         Dim success As Boolean = False
         Try
             Using cmd As SqlCommand = DBConnection.CreateCommand
@@ -877,7 +871,7 @@ Public Class GalaxyTrackCoreSvc
                                     .PickDate = Date.MinValue
                                 End Try
 
-                                .PickListNumber = CInt(SqlConnectionManager.GetIntegerValue(dr(TextResources.PickListNumFName)))
+                                .PickListNumber = SqlConnectionManager.GetIntegerValue(dr(TextResources.PickListNumFName))
                             End With 'with Order
                         End If  'render new order object
 
@@ -887,7 +881,7 @@ Public Class GalaxyTrackCoreSvc
                             .ItemNumber = SqlConnectionManager.GetStringValue(dr(TextResources.ItemNumberFName), , True)
                             .ItemUPC = SqlConnectionManager.GetULongValue(dr(TextResources.ItemUPCFName))
                             .PickQty = SqlConnectionManager.GetDoubleValue(dr(TextResources.PickQtyFName))
-                            .SequenceNumber = CInt(SqlConnectionManager.GetIntegerValue(dr(TextResources.SeqNumFName)))
+                            .SequenceNumber = SqlConnectionManager.GetIntegerValue(dr(TextResources.SeqNumFName))
                             .RFStatus = SqlConnectionManager.GetCharValue(dr(TextResources.RFStatusFName), "O"c)
                             .RFIDFlag = SqlConnectionManager.GetCharValue(dr(TextResources.RFIDFlagFName), "N"c)
                             .UserID = SqlConnectionManager.GetStringValue(dr(TextResources.OperatorIDFName), , True)
@@ -949,7 +943,7 @@ Public Class GalaxyTrackCoreSvc
                                 Catch dex As Exception
                                     .PickDate = Date.MinValue
                                 End Try
-                                .PickListNumber = CInt(SqlConnectionManager.GetIntegerValue(dr(TextResources.PickListNumFName)))
+                                .PickListNumber = SqlConnectionManager.GetIntegerValue(dr(TextResources.PickListNumFName))
                             End With 'with Order
                         End If  'render new order object
 
@@ -959,7 +953,7 @@ Public Class GalaxyTrackCoreSvc
                             .ItemNumber = SqlConnectionManager.GetStringValue(dr(TextResources.ItemNumberFName), , True)
                             .ItemUPC = SqlConnectionManager.GetULongValue(dr(TextResources.ItemUPCFName))
                             .PickQty = SqlConnectionManager.GetDoubleValue(dr(TextResources.PickQtyFName))
-                            .SequenceNumber = CInt(SqlConnectionManager.GetIntegerValue(dr(TextResources.SeqNumFName)))
+                            .SequenceNumber = SqlConnectionManager.GetIntegerValue(dr(TextResources.SeqNumFName))
                             .RFStatus = SqlConnectionManager.GetCharValue(dr(TextResources.RFStatusFName), "O"c)
                             .RFIDFlag = SqlConnectionManager.GetCharValue(dr(TextResources.RFIDFlagFName), "N"c)
                             .UserID = SqlConnectionManager.GetStringValue(dr(TextResources.OperatorIDFName), , True)
@@ -1183,7 +1177,7 @@ Public Class GalaxyTrackCoreSvc
     ''' Opens and then disposes a connection for the given string only. When the catalog matches the
     ''' configured one, the shared DB status is updated as a side effect.
     ''' </summary>
-    Friend Shared Function TestConnectionString(ByVal DBConnString As String) As Object
+    Friend Shared Function TestConnectionString(ByVal DBConnString As String) As Boolean
         Dim RetVal As Boolean = False
         Using conn As New SqlConnection(DBConnString)
             RetVal = TryOpenConnection(conn)

@@ -10,7 +10,6 @@ Imports RenleTro.GalaxyTrack.Sydarel.Core
 ''' </summary>
 Public Class StationManager
     Inherits RenleTro.Threading.ThreadManager
-    Const cStationTimeoutMS As Integer = 50000
     ''' <summary>
     ''' Used both as the idle timer period and as the quiet time after which an online station is
     ''' marked offline.
@@ -123,7 +122,6 @@ Public Class StationManager
         AddHandler GalaxyTrackCoreSvc.ClientTransactionReceived, AddressOf OnClientTransaction
         AddHandler GalaxyTrackCoreSvc.ClientConnectionChanged, AddressOf OnClientConnectionChanged
 
-        mCheckForIdleStationsTimer = New System.Timers.Timer(15000)
         mCheckForIdleStationsTimer = New System.Timers.Timer(cIdleCheckIntervalMS)
         mCheckForIdleStationsTimer.AutoReset = True
         mCheckForIdleStationsTimer.Enabled = True

@@ -125,7 +125,7 @@ Public Class SvcMain
     ''' Clear drops earlier loggers, so calling this again replaces the event log logger instead of
     ''' adding a second one. It returns True on every path.
     ''' </summary>
-    Friend Shared Function ConfigureLogging(level As LC.LogLevel)
+    Friend Shared Function ConfigureLogging(level As LC.LogLevel) As Boolean
         ' add a logger that writes all log messages to the Windows event log
 
         LC.AppLogger.Clear()

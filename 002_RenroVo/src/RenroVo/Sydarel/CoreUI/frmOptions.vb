@@ -81,9 +81,7 @@ Public Class frmOptions
     ''' </summary>
     Private Function CanSave() As Boolean
 
-        Dim boolReturn As Boolean = True
-
-        Return boolReturn
+        Return True
 
     End Function
 
