@@ -5,7 +5,6 @@ Namespace RenleTro.Logger
     ''' </summary>
     Public Enum LogLevel
         Debug = 0
-        DEBG = Debug
         Info = 1
         Message = Info
         Warn = 2

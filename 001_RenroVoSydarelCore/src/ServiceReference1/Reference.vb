@@ -109,7 +109,7 @@ Namespace ServiceReference1
                     retVal = New RenroVo.Sydarel.Core.ServiceReference1.RFIDLabelsServiceGetContainerLineRFIDSumResponse
                     retVal.response = -2
                 End If
-                RenleTro.Logger.AppLogger.LogMsg(RenleTro.Logger.LogLevel.DEBG, "response: {0}", retVal.response.ToString())
+                RenleTro.Logger.AppLogger.LogMsg(RenleTro.Logger.LogLevel.Debug, "response: {0}", retVal.response.ToString())
                 Return retVal.response
             Catch ex As Exception
                 RenleTro.Logger.AppLogger.LogMsg(RenleTro.Logger.LogLevel.Error, "getContainerLineRFIDSum: {0}", ex.Message)
