@@ -53,7 +53,7 @@ Module CoreUITests
             frm.txtGalaxyTrackSQLDataSource.Text = "127.0.0.1"
             frm.txtGalaxyTrackInitialCatalog.Text = "GalaxyTrack"
             frm.chkGalaxyTrackUseSqlLogin.Checked = True
-            Check(frm.pnlSnapshotSQLLogin.Enabled, "Use SQL Login enables the login panel")
+            Check(frm.pnlGalaxyTrackSQLLogin.Enabled, "Use SQL Login enables the login panel")
             frm.txtGalaxyTrackSqlUser.Text = "sydarel"
             frm.txtGalaxyTrackSQLPassword.Text = "sydarel-pw"
             Dim said As New List(Of String)
@@ -71,7 +71,7 @@ Module CoreUITests
             Check(said(1).Contains("failed"), "a wrong password: " & said(1))
             Check(said(2).Contains("failed"), "no data source: " & said(2))
             frm.chkGalaxyTrackUseSqlLogin.Checked = False
-            Check(Not frm.pnlSnapshotSQLLogin.Enabled, "the panel follows the box")
+            Check(Not frm.pnlGalaxyTrackSQLLogin.Enabled, "the panel follows the box")
             ' Integrated security fails inside Mono's client with a long message: only its first line is shown.
             frm.txtGalaxyTrackSQLDataSource.Text = "127.0.0.1"
             test()

@@ -82,14 +82,14 @@ Public Class DBManager
 
     End Function
 
-    Public Shared Function DeleteStation(LineNumber As String) As Boolean
+    Public Shared Function DeleteStation(StnName As String) As Boolean
 
         Dim Client As CoreUIClient = Nothing
         Dim Result As Boolean = False
 
         Try
             Client = New CoreUIClient(CoreclientCallback, App.Configuration.CoreEndpointName)
-            Result = Client.DeleteStation(LineNumber)
+            Result = Client.DeleteStation(StnName)
             Client.Close()
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.FATAL, "Failed to Delete Station.", ex)

@@ -29,7 +29,7 @@ Partial Class frmOptions
         Me.chkGalaxyTrackUseSqlLogin = New System.Windows.Forms.CheckBox()
         Me.btnGalaxyTrackTestSqlConnectionString = New System.Windows.Forms.Button()
         Me.txtGalaxyTrackInitialCatalog = New System.Windows.Forms.TextBox()
-        Me.pnlSnapshotSQLLogin = New System.Windows.Forms.Panel()
+        Me.pnlGalaxyTrackSQLLogin = New System.Windows.Forms.Panel()
         Me.txtGalaxyTrackSqlUser = New System.Windows.Forms.TextBox()
         Me.Label11 = New System.Windows.Forms.Label()
         Me.Label12 = New System.Windows.Forms.Label()
@@ -38,7 +38,7 @@ Partial Class frmOptions
         Me.txtGalaxyTrackSQLDataSource = New System.Windows.Forms.TextBox()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.GroupControl1.SuspendLayout()
-        Me.pnlSnapshotSQLLogin.SuspendLayout()
+        Me.pnlGalaxyTrackSQLLogin.SuspendLayout()
         Me.SuspendLayout()
         '
         'lblOptionName
@@ -88,7 +88,7 @@ Partial Class frmOptions
         Me.GroupControl1.Controls.Add(Me.chkGalaxyTrackUseSqlLogin)
         Me.GroupControl1.Controls.Add(Me.btnGalaxyTrackTestSqlConnectionString)
         Me.GroupControl1.Controls.Add(Me.txtGalaxyTrackInitialCatalog)
-        Me.GroupControl1.Controls.Add(Me.pnlSnapshotSQLLogin)
+        Me.GroupControl1.Controls.Add(Me.pnlGalaxyTrackSQLLogin)
         Me.GroupControl1.Controls.Add(Me.Label10)
         Me.GroupControl1.Controls.Add(Me.txtGalaxyTrackSQLDataSource)
         Me.GroupControl1.Controls.Add(Me.Label2)
@@ -127,16 +127,16 @@ Partial Class frmOptions
         Me.txtGalaxyTrackInitialCatalog.Size = New System.Drawing.Size(174, 23)
         Me.txtGalaxyTrackInitialCatalog.TabIndex = 3
         '
-        'pnlSnapshotSQLLogin
+        'pnlGalaxyTrackSQLLogin
         '
-        Me.pnlSnapshotSQLLogin.Controls.Add(Me.txtGalaxyTrackSqlUser)
-        Me.pnlSnapshotSQLLogin.Controls.Add(Me.Label11)
-        Me.pnlSnapshotSQLLogin.Controls.Add(Me.Label12)
-        Me.pnlSnapshotSQLLogin.Controls.Add(Me.txtGalaxyTrackSQLPassword)
-        Me.pnlSnapshotSQLLogin.Location = New System.Drawing.Point(289, 48)
-        Me.pnlSnapshotSQLLogin.Name = "pnlSnapshotSQLLogin"
-        Me.pnlSnapshotSQLLogin.Size = New System.Drawing.Size(242, 60)
-        Me.pnlSnapshotSQLLogin.TabIndex = 10
+        Me.pnlGalaxyTrackSQLLogin.Controls.Add(Me.txtGalaxyTrackSqlUser)
+        Me.pnlGalaxyTrackSQLLogin.Controls.Add(Me.Label11)
+        Me.pnlGalaxyTrackSQLLogin.Controls.Add(Me.Label12)
+        Me.pnlGalaxyTrackSQLLogin.Controls.Add(Me.txtGalaxyTrackSQLPassword)
+        Me.pnlGalaxyTrackSQLLogin.Location = New System.Drawing.Point(289, 48)
+        Me.pnlGalaxyTrackSQLLogin.Name = "pnlGalaxyTrackSQLLogin"
+        Me.pnlGalaxyTrackSQLLogin.Size = New System.Drawing.Size(242, 60)
+        Me.pnlGalaxyTrackSQLLogin.TabIndex = 10
         '
         'txtGalaxyTrackSqlUser
         '
@@ -224,8 +224,8 @@ Partial Class frmOptions
         Me.Text = "Options"
         Me.GroupControl1.ResumeLayout(False)
         Me.GroupControl1.PerformLayout()
-        Me.pnlSnapshotSQLLogin.ResumeLayout(False)
-        Me.pnlSnapshotSQLLogin.PerformLayout()
+        Me.pnlGalaxyTrackSQLLogin.ResumeLayout(False)
+        Me.pnlGalaxyTrackSQLLogin.PerformLayout()
         Me.ResumeLayout(False)
 
     End Sub
@@ -237,7 +237,7 @@ Partial Class frmOptions
     Friend WithEvents GroupControl1 As GroupBox
     Friend WithEvents btnGalaxyTrackTestSqlConnectionString As Button
     Friend WithEvents txtGalaxyTrackInitialCatalog As TextBox
-    Friend WithEvents pnlSnapshotSQLLogin As Panel
+    Friend WithEvents pnlGalaxyTrackSQLLogin As Panel
     Friend WithEvents txtGalaxyTrackSqlUser As TextBox
     Friend WithEvents Label11 As Label
     Friend WithEvents Label12 As Label

@@ -128,7 +128,7 @@ Public Class frmOptions
 
     Private Sub chkGalaxyTrackUseSqlLogin_CheckedChanged(sender As Object, e As EventArgs) Handles chkGalaxyTrackUseSqlLogin.CheckedChanged
 
-        pnlSnapshotSQLLogin.Enabled = chkGalaxyTrackUseSqlLogin.Checked
+        pnlGalaxyTrackSQLLogin.Enabled = chkGalaxyTrackUseSqlLogin.Checked
 
     End Sub
 
