@@ -5,7 +5,6 @@ Imports RenleTro.GalaxyTrack.Sydarel.Core
 Imports RenleTro.Data
 Imports System.Data.SqlClient
 Imports LogicNP.CryptoLicensing
-Imports System.Net.Http
 
 ''' <summary>
 ''' Implements the station-facing WCF contract. Each call opens its own SqlConnection and
