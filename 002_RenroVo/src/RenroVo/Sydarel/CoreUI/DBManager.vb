@@ -24,7 +24,7 @@ Public Class DBManager
             lstStation = Client.GetStationList
             Client.Close()
         Catch ex As Exception
-            AppLogger.LogMsg(LogLevel.FATAL, "Failed to GetStationList from Core.", ex)
+            AppLogger.LogMsg(LogLevel.Fatal, "Failed to GetStationList from Core.", ex)
             If Client IsNot Nothing Then
                 ' Abort releases a faulted channel without the clean close that would fail; Client
                 ' is still Nothing if the constructor threw.
@@ -54,7 +54,7 @@ Public Class DBManager
             If Client IsNot Nothing Then
                 Client.Abort()
             End If
-            AppLogger.LogMsg(LogLevel.FATAL, "Failed to Update Station.", ex)
+            AppLogger.LogMsg(LogLevel.Fatal, "Failed to Update Station.", ex)
         End Try
 
         Return Result
@@ -71,7 +71,7 @@ Public Class DBManager
             Result = Client.InsertStation(StnInfo)
             Client.Close()
         Catch ex As Exception
-            AppLogger.LogMsg(LogLevel.FATAL, "Failed to Insert Station.", ex)
+            AppLogger.LogMsg(LogLevel.Fatal, "Failed to Insert Station.", ex)
             If Client IsNot Nothing Then
                 Client.Abort()
             End If
@@ -92,7 +92,7 @@ Public Class DBManager
             Result = Client.DeleteStation(StnName)
             Client.Close()
         Catch ex As Exception
-            AppLogger.LogMsg(LogLevel.FATAL, "Failed to Delete Station.", ex)
+            AppLogger.LogMsg(LogLevel.Fatal, "Failed to Delete Station.", ex)
             If Client IsNot Nothing Then
                 Client.Abort()
             End If

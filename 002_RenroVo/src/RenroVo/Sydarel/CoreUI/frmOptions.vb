@@ -68,7 +68,7 @@ Public Class frmOptions
 
 #End Region
 
-#Region "Snapshot Database Setting Changed"
+#Region "Settings"
 
     Private Sub SetToolTips()
 
